@@ -314,7 +314,6 @@ TransferEnd:
 
     Dim Stap() As Boolean
 
-    Private Const n As String = vbCrLf
     Private b_recovery As Boolean
     Private b_start_transfer As Boolean
 

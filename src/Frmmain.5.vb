@@ -13,7 +13,6 @@ Partial Public Class Frmmain
     Dim percent6 As Integer
 
 
-    Const n As String = ControlChars.CrLf 'For new line in Textbox
     Public CustomBootargs As String
 
 #Region "Bevestig_Orgflash"

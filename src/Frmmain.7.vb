@@ -602,7 +602,7 @@ urexit:
     ''' reading any reply. The "current" fields are copied from the inputs, not read back from the
     ''' box.
     ''' </summary>
-    Private Sub CmdSetreseller_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CmdSetreseller_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdSetreseller.Click
 
         'Disable buttons
         CmdSetreseller.Enabled = False

@@ -3,7 +3,6 @@ Imports System.Threading
 Partial Public Class Frmmain
     Inherits System.Windows.Forms.Form
 
-    Const n As String = vbNewLine
     Dim b_E2flash As Boolean
     Dim I_bootstop As Integer
     Dim B_bootstop As Boolean
@@ -12,8 +11,6 @@ Partial Public Class Frmmain
 
     Friend WithEvents Timer4 As System.Windows.Forms.Timer
     Friend WithEvents ChkUSBflashE2 As System.Windows.Forms.CheckBox
-
-    Private Property Serial As IO.Ports.SerialPort
 
     ''' <summary>
     ''' Polls for the bootloader prompt by sending a line feed on each tick. It gives up after 21
@@ -440,6 +437,211 @@ E_:
         b_E2flash = False
         ' Clears Stap(0) to Stap(20), so Stap needs at least 21 entries. Only Stap(0) is re-armed,
         ' and only while connected, so a new run starts again at the ping stage.
+        For n As Integer = 0 To 20
+            Stap(n) = False
+        Next
+        If B_Connect Then
+            b_wait_ping = False
+            Stap(0) = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Flashes an original 32 MiB image like Flash_E2: its part from 3 MiB on, &H1D00000 bytes, goes
+    ''' to RAM through Bevestig_Orgflash and from there to flash A0300000 ... A1FFFFFF, as in
+    ''' Recovery_AT7000. Stages in Stap: 0 ping and network, 1 load, 2 and 3 RAM CRC, 4 erase, 5
+    ''' write, 6 and 7 flash CRC. A failed step jumps to O_.
+    ''' </summary>
+    Private Sub Flash_Org()
+        CmdFullO.Enabled = False
+        CmdBoot.Enabled = False
+        CmdReboot.Enabled = False
+        b_Orgflash = True
+        b_wait_ping = False
+        b_start_transfer = True
+        GroupBox1.Enabled = False
+        GroupBox2.Enabled = False
+        GroupBox15.Enabled = False
+        GroupBox3.Enabled = False
+        GroupBox5.Enabled = False
+        GroupBox6.Enabled = False
+        GroupBox7.Enabled = False
+        GroupBox8.Enabled = False
+        GroupBox10.Enabled = False
+        GroupBox17.Enabled = False
+        TxtStatus12.Text = ""
+        TxtSerial.Text = ""
+        TxtStatus12.AppendText("Install original flash image" + vbNewLine)
+        If New System.IO.FileInfo(TxtFullO1.Text).Length <> &H2000000 Then
+            TxtStatus12.AppendText(vbNewLine & "Wrong filesize !  Install aborted" & vbNewLine)
+            MsgBox("Original flash file wrong filesize !!!" & vbNewLine & vbNewLine & "Please check your original flash file", vbExclamation, Me.Text)
+            GoTo O_
+        End If
+        If b_at7000_org Then b_wait_ping = True
+        If Not b_wait_ping And Stap(0) And b_Connected Then
+            TxtStatus12.AppendText("Ping ServerIP ( " & TxtServerip.Text & " )...")
+            Serial_Write("ping " & TxtServerip.Text & vbLf)
+            Do Until Prompt()
+                Application.DoEvents()
+            Loop
+            TxtStatus12.AppendText(vbTab & "Done" + vbNewLine)
+            If Not TxtSerial.Text.Contains("is alive") Then
+                TxtStatus12.AppendText("Ping to serverIP (PC) Failed !!!" + vbNewLine)
+                MsgBox("Ping to serverIP (PC) Failed !!!" & vbNewLine & vbNewLine & "Please check your network", vbExclamation, Me.Text)
+                GoTo O_
+            End If
+            b_wait_ping = True
+            TxtStatus12.AppendText("Host is alive" + vbNewLine)
+        End If
+        If b_wait_ping And Stap(0) And b_Connected Then
+            TxtSerial.Text = ""
+            TxtStatus12.AppendText("Set IP-adress and serverIP...")
+            Send_settings()
+            TxtStatus12.AppendText(vbTab & "Done" + vbNewLine)
+            Do Until Prompt()
+                Application.DoEvents()
+            Loop
+            Stap(0) = False
+            Stap(1) = True
+        End If
+
+' Upload target for restarting the load after a rejected TFTP source port.
+Upload_O:
+        If Stap(1) And Prompt() And b_Connected Then
+            TxtStatus12.AppendText("Uploading image...")
+            TxtStatus12.Refresh()
+            TxtSerial.Text = ""
+            b_installing = True
+            B_Pauze_log = True
+            ' As in Flash_E2, b_at7000_org selects RAM at a4000000 instead of a5000000.
+            If Not b_at7000_org Then
+                Serial_Write("tftp a5000000 " & System.IO.Path.GetFileName(TxtFullO1.Text) & vbLf)
+            Else
+                Serial_Write("tftp a4000000 " & System.IO.Path.GetFileName(TxtFullO1.Text) & vbLf)
+            End If
+            Thread.Sleep(500)
+            Do Until Prompt()
+                Application.DoEvents()
+                If SrcP < 1024 And SrcP > 0 And SrcP <> old_SrcP Then
+                    old_SrcP = SrcP
+                    Debug_log("Restart upload, port number to low: " & Str(SrcP))
+                    TxtStatus12.AppendText(vbTab & vbTab & "Aborted !!!" + vbNewLine)
+                    Stap(3) = False
+                    Stap(4) = False
+                    Stap(1) = True
+                    If Serial.IsOpen Then Serial_Write(Chr(3) & vbLf)
+                    Do Until Prompt()
+                        Application.DoEvents()
+                    Loop
+                    GoTo Upload_O
+                End If
+                TxtStatus12.AppendText(".")
+                Thread.Sleep(200)
+            Loop
+            B_Pauze_log = False
+            Stap(1) = False
+            Stap(2) = True
+            TxtStatus12.AppendText(vbTab & vbTab & "Done" + vbNewLine)
+        End If
+        If Stap(2) And Prompt() And b_Connected Then
+            TxtStatus12.AppendText("Check CRC...")
+            TxtSerial.Text = ""
+            If Not b_at7000_org Then
+                Serial_Write("crc a5000000 1d00000" & vbLf)
+            Else
+                Serial_Write("crc a4000000 1d00000" & vbLf)
+            End If
+            Do Until Prompt()
+                Application.DoEvents()
+            Loop
+            Stap(2) = False
+            Stap(3) = True
+            TxtStatus12.AppendText(vbTab & vbTab & "Done" + vbNewLine)
+        End If
+        If Stap(3) And (TxtSerial.Text.Contains("CRC32 for a5000000 ... a6cfffff") Or TxtSerial.Text.Contains("CRC32 for a4000000 ... a5cfffff")) And b_Connected Then
+            crc = Mid(TxtSerial.Text, InStr(TxtSerial.Text, "==>") + 4, 8).ToUpper
+            If crc = CRC32 Then
+                TxtStatus12.AppendText("CRC check OK" & "  ==> " & crc & n)
+            Else
+                TxtStatus12.AppendText("CRC check Failed !!! " & crc & n)
+                MsgBox("CRC check Failed !!!", vbExclamation, Me.Text)
+                GoTo O_
+            End If
+            Stap(3) = False
+            Stap(4) = True
+        End If
+        If Stap(4) And Prompt() And b_Connected Then
+            TxtStatus12.AppendText("Erase data" + vbNewLine)
+            TxtSerial.Text = ""
+            Serial_Write("erase A0300000 A1FFFFFF" & vbLf)
+            Do Until Prompt()
+                Application.DoEvents()
+                TxtStatus12.AppendText(".")
+                Thread.Sleep(200)
+            Loop
+            Stap(4) = False
+            Stap(5) = True
+            TxtStatus12.AppendText("Done" + vbNewLine)
+        End If
+        If Stap(5) And Prompt() And b_Connected Then
+            TxtStatus12.AppendText("Write data" + vbNewLine)
+            TxtSerial.Text = ""
+            If Not b_at7000_org Then
+                Serial_Write("cp.b a5000000 A0300000 1d00000" & vbLf)
+            Else
+                Serial_Write("cp.b a4000000 A0300000 1d00000" & vbLf)
+            End If
+            Do Until Prompt()
+                Application.DoEvents()
+                TxtStatus12.AppendText(".")
+                Thread.Sleep(200)
+            Loop
+            Stap(5) = False
+            Stap(6) = True
+            TxtStatus12.AppendText("Done" + vbNewLine)
+        End If
+        If Stap(6) And Prompt() And b_Connected Then
+            TxtStatus12.AppendText("Check CRC...")
+            TxtSerial.Text = ""
+            Serial_Write("crc A0300000 1d00000" & vbLf)
+            Do Until Prompt()
+                Application.DoEvents()
+            Loop
+            Stap(6) = False
+            Stap(7) = True
+            TxtStatus12.AppendText(vbTab & vbTab & "Done" + vbNewLine)
+        End If
+        If Stap(7) And TxtSerial.Text.Contains("CRC32 for a0300000 ... a1ffffff") And b_Connected Then
+            crc = Mid(TxtSerial.Text, InStr(TxtSerial.Text, "==>") + 4, 8).ToUpper
+            If crc = CRC32 Then
+                TxtStatus12.AppendText("CRC check OK" & "  ==> " & crc & n)
+            Else
+                TxtStatus12.AppendText("CRC check Failed !!!" + vbNewLine)
+                MsgBox("CRC check Failed !!!", vbExclamation, Me.Text)
+                GoTo O_
+            End If
+            Stap(7) = False
+            Stap(8) = True
+        End If
+        b_start_transfer = False
+        MsgBox("Original Image installed." & vbNewLine & "Press the 'boot' button or power off - power on your AT7000", vbInformation, Me.Text)
+' Shared exit for both success and abort.
+O_:
+        CmdFullO.Enabled = True
+        CmdBoot.Enabled = True
+        CmdReboot.Enabled = True
+        GroupBox1.Enabled = True
+        GroupBox2.Enabled = True
+        GroupBox15.Enabled = True
+        GroupBox3.Enabled = True
+        GroupBox5.Enabled = True
+        GroupBox6.Enabled = True
+        GroupBox7.Enabled = True
+        GroupBox8.Enabled = True
+        GroupBox10.Enabled = True
+        GroupBox17.Enabled = True
+        b_start_transfer = False
+        b_Orgflash = False
         For n As Integer = 0 To 20
             Stap(n) = False
         Next

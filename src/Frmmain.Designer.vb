@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Frmmain
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -302,7 +318,7 @@ Partial Class Frmmain
         '
         'CmbPort
         '
-        Me.CmbPort.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.CmbPort.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDown
         Me.CmbPort.FormattingEnabled = True
         Me.CmbPort.Location = New System.Drawing.Point(6, 21)
         Me.CmbPort.Name = "CmbPort"
@@ -1843,4 +1859,22 @@ Partial Class Frmmain
         Me.ResumeLayout(False)
 
     End Sub
+    Friend WithEvents ChkManual As System.Windows.Forms.CheckBox
+    Friend WithEvents CmbReseller As System.Windows.Forms.ComboBox
+    Friend WithEvents CmdAll As System.Windows.Forms.Button
+    Friend WithEvents CmdSetreseller As System.Windows.Forms.Button
+    Friend WithEvents GroupBox19 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents TxtATCip As System.Windows.Forms.TextBox
+    Friend WithEvents TxtATCport As System.Windows.Forms.TextBox
+    Friend WithEvents TxtCLoader As System.Windows.Forms.TextBox
+    Friend WithEvents TxtCReseller As System.Windows.Forms.TextBox
+    Friend WithEvents TxtLoader As System.Windows.Forms.TextBox
+    Friend WithEvents TxtStatus14 As System.Windows.Forms.RichTextBox
 End Class

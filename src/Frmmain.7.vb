@@ -666,7 +666,7 @@ urexit:
     'Open verwijzing forum
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
         'Open website
-        Process.Start("http://www.boxforum.example/wbb2/index.php")
+        Process.Start("xdg-open", "http://www.boxforum.example/wbb2/index.php")
     End Sub
 
 

@@ -293,9 +293,10 @@ Partial Public Class Frmmain
         If IO.File.Exists(Custom_file()) Then CustomBootargs = IO.File.ReadAllText(Custom_file())
     End Sub
 
+    ' Mono's Process.Start opens no document here, so the file goes to the desktop's opener.
     Private Sub CmdCustom_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdCustom.Click
         If Not IO.File.Exists(Custom_file()) Then IO.File.WriteAllText(Custom_file(), "")
-        Process.Start(Custom_file())
+        Process.Start("xdg-open", Custom_file())
     End Sub
 
     ' The box's environment, name=value a line, into a file chosen with SaveFileDialog1.

@@ -45,7 +45,7 @@ Partial Public Class Frmmain
             Debug.Print("Sourceport: " & Str(SrcP))
 
             ' A nonzero L_Blksize replaces the 512 default and sizes the buffers below before
-            ' Chk512 is looked at.
+            ' Chk512 is looked at, which sizes them for 512 again.
             If ((L_Blksize = L_max_blksize) = False And L_Blksize <> 0) Then
                 L_max_blksize = L_Blksize
             End If
@@ -86,6 +86,7 @@ Partial Public Class Frmmain
                 End If
             Else
                 L_max_blksize = 512
+                ReDim Dataout(L_max_blksize - 1 + 4)
             End If
 
             filesize = New System.IO.FileInfo(fileMini).Length
@@ -308,6 +309,7 @@ SendEnd:
                 End If
             Else
                 L_max_blksize = 512
+                ReDim Dataout(L_max_blksize - 1 + 4)
             End If
 
             filesize = New System.IO.FileInfo(fileMaxi).Length

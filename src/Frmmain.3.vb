@@ -92,6 +92,7 @@ Partial Public Class Frmmain
                 End If
             Else
                 blocklengt = 512
+                ReDim TrackBuf(blocklengt - 1 + 4)
             End If
             filesize = New System.IO.FileInfo(fileUrecover).Length
             Debug.Print("Filesize: " + Str(filesize) + " - crc32: " + GetCRC32(fileUrecover))

@@ -533,6 +533,7 @@ end_recovery:
 
             Else
                 BlockSize = 512
+                ReDim sendBuff(BlockSize + 4 - 1)
             End If
 
             filesize = New System.IO.FileInfo(TxtFullO.Text).Length

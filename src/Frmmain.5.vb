@@ -98,6 +98,7 @@ Partial Public Class Frmmain
             Else
                 ' The ticked 512 box skips the announcement and uses 512-byte blocks.
                 blocksize = 512
+                ReDim buffer(blocksize - 1 + 4)
             End If
 
             ' The first 3145728 bytes of the file are not sent, so filesize counts only what

@@ -247,7 +247,7 @@ fourthWhile:
                 TxtStatus3.AppendText("CRC check Failed !!!" + vbTab + crc + " - " + CRC32 + vbCrLf)
                 CRC_bad = True
                 MsgBox("CRC check Failed !!!", MsgBoxStyle.Exclamation, Me.Text)
-                GoTo Maxiexit
+                If crcfault < Retries Then Exit While Else GoTo Maxiexit
             End If
 
             While Not Prompt()

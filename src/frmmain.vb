@@ -296,6 +296,7 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                 End If
             Else
                 DefblksizeAT7000 = &H200
+                ReDim inbufAT7000(DefblksizeAT7000 - 1 + 4)
             End If
             ' The recovery file is sent as it is, with no boot-argument header, so filesize here
             ' is just its length.

@@ -143,3 +143,27 @@ Friend Class Session
         Form.Dispose()
     End Sub
 End Class
+
+' A desktop opener (xdg-open) first on PATH that notes what it is asked to open.
+Friend Class Opener
+    Implements IDisposable
+    ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "opener-" & Guid.NewGuid().ToString("N"))
+    ReadOnly searchPath As String = Environment.GetEnvironmentVariable("PATH")
+
+    Sub New()
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(IO.Path.Combine(folder, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & folder & "/opened""" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(folder, "xdg-open")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", folder & ":" & searchPath)
+    End Sub
+
+    Function Opened() As String
+        Session.WaitFor(Function() File.Exists(IO.Path.Combine(folder, "opened")), 10)
+        Return File.ReadAllText(IO.Path.Combine(folder, "opened"))
+    End Function
+
+    Sub Dispose() Implements IDisposable.Dispose
+        Environment.SetEnvironmentVariable("PATH", searchPath)
+        Directory.Delete(folder, True)
+    End Sub
+End Class

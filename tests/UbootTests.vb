@@ -1,0 +1,59 @@
+Public Class UbootTests
+    <Fact>
+    Public Sub Mini_install_with_512_byte_packets_flashes_it_and_sets_it_active()
+        Dim image() As Byte = Session.Image(&HFF21)
+        File.WriteAllBytes(Session.ProgramFile("ubootflasher"), image)
+        Using line As New BoxLine, session As New Session
+            session.Connect(line)
+            session.Form.Chk512.Checked = True
+            session.Click(session.Form.CmdMiniInstall)
+            Assert.Equal({"Mini U-boot installed." & vbCrLf & "Do you want to set it active?",
+                          "Mini U-boot installed." & vbCrLf & "Press the 'boot' button or power off - power on your UFS910"}, session.Messages)
+            Assert.Equal(image, line.Flash(&HA0030000L, image.Length))
+            Assert.Contains("bootcmd=bootm a0030000" & vbCrLf, line.SavedEnv())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Maxi_install_over_tftp_runs_the_flasher_and_logs_it()
+        Dim image() As Byte = Session.Image(&H50000, flasher:=True)
+        File.WriteAllBytes(Session.ProgramFile("uflasherHDbox.app"), image)
+        Using line As New BoxLine, session As New Session
+            session.Connect(line)
+            session.Click(session.Form.CmdMaxiInstall)
+            Assert.Equal("Maxi U-boot installed." & vbCrLf & "Your AT7000 is now booting with Maxi U-boot", session.Messages.Single())
+            Assert.Equal(image, line.Ram(&HA4000000L, image.Length))
+            Assert.Contains("ready with flashing uboot", session.Form.TxtSerial.Text)
+            Assert.Contains("Uploading image using TFTP", File.ReadAllText(Session.ProgramFile("debug.log")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Maxi_install_from_usb_retries_a_bad_crc_once_then_stops()
+        File.WriteAllBytes(Session.ProgramFile("uflasherHDbox.app"), Session.Image(&H50000, flasher:=True))
+        File.Delete(Session.ProgramFile("debug.log"))
+        Using line As New BoxLine, session As New Session
+            line.PutOnUsb("uflasherHDbox.app", New Byte(&H50000 - 1) {})
+            session.Connect(line)
+            session.Form.ChkUSBmaxi.Checked = True
+            session.Click(session.Form.CmdMaxiInstall)
+            Assert.Equal({"CRC check Failed !!!", "CRC check Failed !!!"}, session.Messages)
+            Dim log As String = File.ReadAllText(Session.ProgramFile("debug.log"))
+            Assert.Contains("CRC fault 1 upload it again", log)
+            Assert.Contains("CRC check Failed !!! crc: '", log)
+            Assert.DoesNotContain("ready with flashing uboot", session.Form.TxtSerial.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Original_install_over_tftp_runs_the_flasher()
+        Dim image() As Byte = Session.Image(&H90000, flasher:=True)
+        File.WriteAllBytes(Session.ProgramFile("ubootflasherOrg.app"), image)
+        Using line As New BoxLine, session As New Session
+            session.Connect(line)
+            session.Click(session.Form.CmdUrecover)
+            Assert.Equal("Original U-boot 1.1.2 installed." & vbCrLf & "Your AT7000 is now booting with Original U-boot 1.1.2", session.Messages.Single())
+            Assert.Equal(image, line.Ram(&HA4000000L, image.Length))
+        End Using
+    End Sub
+End Class

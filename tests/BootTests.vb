@@ -37,7 +37,7 @@ Public Class BootTests
             File.WriteAllText(opener.Opened(), "bootdesc_0 = ---mine---" & vbCrLf & "menutimeout=700" & vbCrLf)
             session.Form.ChkCustom.Checked = True
             session.Click(session.Form.CmdBootdesc)
-            Assert.Contains("bootdesc_0=---mine---" & vbCrLf, line.SavedEnv())
+            Assert.Contains("bootdesc_0=---mine---" & vbCrLf, line.SavedEnv("mine"))
             Assert.Contains("menutimeout=700" & vbCrLf, line.SavedEnv())
         End Using
     End Sub
@@ -71,10 +71,11 @@ Public Class BootTests
             session.Connect(line)
             session.Form.RadioButton3.Checked = True
             session.Click(session.Form.CmdDefault)
-            Assert.Contains("default=1" & vbCrLf, line.SavedEnv())
+            Assert.Contains("default=1" & vbCrLf, line.SavedEnv("default=1"))
+            Assert.True(session.Form.GroupBox10.Enabled)
             session.Form.TxtMenuTimeout.Text = "5000"
             session.Click(session.Form.CmdSetBoottimeout)
-            Assert.Contains("menutimeout=5000" & vbCrLf, line.SavedEnv())
+            Assert.Contains("menutimeout=5000" & vbCrLf, line.SavedEnv("menutimeout=5000"))
         End Using
     End Sub
 

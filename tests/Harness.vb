@@ -33,9 +33,12 @@ Friend Class BoxLine
         Return data
     End Function
 
-    ' The environment the box saved with saveenv.
-    Function SavedEnv() As String
-        Return File.ReadAllText(Path.Combine(Folder, "env.txt"))
+    ' The environment the box saved with saveenv, once it holds text: some flows end before
+    ' the box has answered their last saveenv.
+    Function SavedEnv(Optional ByVal text As String = "") As String
+        Dim saved As String = Path.Combine(Folder, "env.txt")
+        Session.WaitFor(Function() File.Exists(saved) AndAlso File.ReadAllText(saved).Contains(text), 10)
+        Return File.ReadAllText(saved)
     End Function
 
     Sub PutOnUsb(ByVal name As String, ByVal data() As Byte)
@@ -58,7 +61,8 @@ Friend Class Session
     Public ReadOnly Messages As New List(Of String)
     Public Answer As DialogResult = DialogResult.Yes
     Public FileName As String
-    Private WithEvents watcher As New Timer With {.Interval = 100}
+    ReadOnly answered As New HashSet(Of Form)
+    Dim watching As Boolean = True
 
     Shared Sub New()
         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
@@ -66,7 +70,23 @@ Friend Class Session
 
     Sub New()
         Form.Show()
-        watcher.Start()
+        For Each work As Threading.ThreadStart In New Threading.ThreadStart() {AddressOf Watch, AddressOf Pump}
+            Dim thread As New Threading.Thread(work)
+            thread.IsBackground = True
+            thread.Start()
+        Next
+    End Sub
+
+    ' Under Mono, a DoEvents that finds an X event but no message waits up to 15 ms for the next
+    ' one, at each block of a TFTP transfer; a message each millisecond cuts that wait short.
+    Private Sub Pump()
+        Do While watching
+            Threading.Thread.Sleep(1)
+            Try
+                Form.BeginInvoke(New MethodInvoker(AddressOf Idle))
+            Catch ex As Exception
+            End Try
+        Loop
     End Sub
 
     ' The image files that the program sends from its folder.
@@ -82,19 +102,33 @@ Friend Class Session
         Return data
     End Function
 
-    Private Sub watcher_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles watcher.Tick
-        For Each dialog As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            Dim text As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-            If text IsNot Nothing Then
-                Messages.Add(text.GetValue(dialog))
-                dialog.DialogResult = Answer
-            ElseIf dialog IsNot Form Then
-                Dim controls As List(Of Control) = All(dialog)
-                Dim label As Control = controls.First(Function(c) c.Text = "File name:")
-                controls.First(Function(c) c.GetType() Is GetType(ComboBox) And Math.Abs(c.Top - label.Top) < 10).Text = FileName
-                controls.OfType(Of Button)().First(Function(b) b.Text = "Save" Or b.Text = "Open").PerformClick()
-            End If
-        Next
+    Private Sub Idle()
+    End Sub
+
+    Private Sub Watch()
+        Do While watching
+            Threading.Thread.Sleep(100)
+            Try
+                For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot Form).ToArray()
+                    dialog.BeginInvoke(New Action(Of Form)(AddressOf Answer_dialog), dialog)
+                Next
+            Catch ex As Exception
+            End Try
+        Loop
+    End Sub
+
+    Private Sub Answer_dialog(ByVal dialog As Form)
+        If Not answered.Add(dialog) Then Exit Sub
+        Dim text As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If text IsNot Nothing Then
+            Messages.Add(text.GetValue(dialog))
+            dialog.DialogResult = Answer
+        Else
+            Dim controls As List(Of Control) = All(dialog)
+            Dim label As Control = controls.First(Function(c) c.Text = "File name:")
+            controls.First(Function(c) c.GetType() Is GetType(ComboBox) And Math.Abs(c.Top - label.Top) < 10).Text = FileName
+            controls.OfType(Of Button)().First(Function(b) b.Text = "Save" Or b.Text = "Open").PerformClick()
+        End If
     End Sub
 
     Private Shared Function All(ByVal parent As Control) As List(Of Control)
@@ -115,7 +149,7 @@ Friend Class Session
         Loop
     End Sub
 
-    ' The control's tab is shown first, as a user has to.
+    ' The control's tab is shown first, and the control takes the focus, as with a mouse click.
     Sub Click(ByVal button As Control)
         Dim page As Control = button.Parent
         Do Until page Is Nothing OrElse TypeOf page Is TabPage
@@ -123,6 +157,7 @@ Friend Class Session
         Loop
         If page IsNot Nothing Then Form.TabControl1.SelectedTab = page
         Assert.True(button.Enabled, button.Name & " is disabled")
+        button.Focus()
         CType(button, IButtonControl).PerformClick()
     End Sub
 
@@ -138,7 +173,7 @@ Friend Class Session
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
-        watcher.Stop()
+        watching = False
         GetType(Frmmain).GetMethod("Disconnect", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, Nothing)
         Form.Dispose()
     End Sub

@@ -38,7 +38,7 @@ Public Class SettingsTests
             session.Click(session.Form.CmdReadGate)
             Session.WaitFor(Function() session.Form.TextBox4.Text <> "")
             Assert.Equal("127.0.0.2", session.Form.TextBox4.Text)
-            Assert.Contains("gatewayip=127.0.0.2", line.SavedEnv())
+            Assert.Contains("gatewayip=127.0.0.2", line.SavedEnv("127.0.0.2"))
             Assert.Contains("ipaddr=127.0.0.9", line.SavedEnv())
         End Using
     End Sub

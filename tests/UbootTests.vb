@@ -10,7 +10,7 @@ Public Class UbootTests
             Assert.Equal({"Mini U-boot installed." & vbCrLf & "Do you want to set it active?",
                           "Mini U-boot installed." & vbCrLf & "Press the 'boot' button or power off - power on your UFS910"}, session.Messages)
             Assert.Equal(image, line.Flash(&HA0030000L, image.Length))
-            Assert.Contains("bootcmd=bootm a0030000" & vbCrLf, line.SavedEnv())
+            Assert.Contains("bootcmd=bootm a0030000" & vbCrLf, line.SavedEnv("a0030000"))
         End Using
     End Sub
 

@@ -121,7 +121,6 @@ Partial Public Class Frmmain
         Timer3.Enabled = True
         CmdStart.Text = "Disconnect"
         Enable_box_controls(True)
-        Debug_log("Connected to " & CmbPort.Text)
     End Sub
 
     Private Sub Disconnect()

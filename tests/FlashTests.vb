@@ -1,10 +1,8 @@
-Imports System.Reflection
-
 Public Class FlashTests
     ' A click on the tab strip, which picks the caption of the flash button.
     Private Shared Sub ShowTab(ByVal session As Session, ByVal page As TabPage)
         session.Form.TabControl1.SelectedTab = page
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(session.Form.TabControl1, {EventArgs.Empty})
+        Session.RaiseClick(session.Form.TabControl1)
     End Sub
 
     <Fact>

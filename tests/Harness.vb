@@ -59,7 +59,6 @@ Friend Class Session
     Implements IDisposable
     Public ReadOnly Form As New Frmmain
     Public ReadOnly Messages As New List(Of String)
-    Public Answer As DialogResult = DialogResult.Yes
     Public FileName As String
     ReadOnly answered As New HashSet(Of Form)
     Dim watching As Boolean = True
@@ -105,6 +104,7 @@ Friend Class Session
     Private Sub Idle()
     End Sub
 
+    ' Each dialog that the program opens is answered once, on its own thread.
     Private Sub Watch()
         Do While watching
             Threading.Thread.Sleep(100)
@@ -122,7 +122,7 @@ Friend Class Session
         Dim text As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         If text IsNot Nothing Then
             Messages.Add(text.GetValue(dialog))
-            dialog.DialogResult = Answer
+            dialog.DialogResult = DialogResult.Yes
         Else
             Dim controls As List(Of Control) = All(dialog)
             Dim label As Control = controls.First(Function(c) c.Text = "File name:")
@@ -159,6 +159,11 @@ Friend Class Session
         Assert.True(button.Enabled, button.Name & " is disabled")
         button.Focus()
         CType(button, IButtonControl).PerformClick()
+    End Sub
+
+    ' A click on a control that has no PerformClick, such as the tab strip or a picture.
+    Shared Sub RaiseClick(ByVal control As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 
     ' The box's own addresses are this machine's.

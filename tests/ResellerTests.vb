@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 Public Class ResellerTests
     <Fact>
     Public Sub Reseller_id_typed_by_hand_is_set_on_the_box()
@@ -51,7 +49,7 @@ Public Class ExitTests
     <Fact>
     Public Sub The_header_opens_the_forum()
         Using session As New Session, opener As New Opener
-            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(session.Form.PictureBox1, {EventArgs.Empty})
+            Session.RaiseClick(session.Form.PictureBox1)
             Assert.Equal("http://www.boxforum.example/wbb2/index.php", opener.Opened())
         End Using
     End Sub

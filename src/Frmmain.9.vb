@@ -56,7 +56,6 @@ Partial Public Class Frmmain
         fileMaxi = Path.Combine(My.Application.Info.DirectoryPath, "uflasherHDbox.app")
         fileUrecover = Path.Combine(My.Application.Info.DirectoryPath, "ubootflasherOrg.app")
         fileUrecAT7000 = Path.Combine(My.Application.Info.DirectoryPath, "urecoverAT_7000.app")
-        ReDim Stap(20)
         Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ValvaNia")
         If key IsNot Nothing Then
             For Each field As TextBox In Network_fields()

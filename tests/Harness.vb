@@ -69,23 +69,9 @@ Friend Class Session
 
     Sub New()
         Form.Show()
-        For Each work As Threading.ThreadStart In New Threading.ThreadStart() {AddressOf Watch, AddressOf Pump}
-            Dim thread As New Threading.Thread(work)
-            thread.IsBackground = True
-            thread.Start()
-        Next
-    End Sub
-
-    ' Under Mono, a DoEvents that finds an X event but no message waits up to 15 ms for the next
-    ' one, at each block of a TFTP transfer; a message each millisecond cuts that wait short.
-    Private Sub Pump()
-        Do While watching
-            Threading.Thread.Sleep(1)
-            Try
-                Form.BeginInvoke(New MethodInvoker(AddressOf Idle))
-            Catch ex As Exception
-            End Try
-        Loop
+        Dim thread As New Threading.Thread(AddressOf Watch)
+        thread.IsBackground = True
+        thread.Start()
     End Sub
 
     ' The image files that the program sends from its folder.
@@ -100,9 +86,6 @@ Friend Class Session
         If flasher Then Array.Copy(New Byte() {&H27, &H5, &H19, &H56}, data, 4)
         Return data
     End Function
-
-    Private Sub Idle()
-    End Sub
 
     ' Each dialog that the program opens is answered once, on its own thread.
     Private Sub Watch()

@@ -54,7 +54,7 @@ Partial Public Class Frmmain
             ReDim FileBytes(L_max_blksize - 1)
             ReDim miniframe(3)
 
-            fstms = New FileStream(fileMini, FileMode.Open)
+            fstms = New FileStream(fileMini, FileMode.Open, FileAccess.Read)
             readblk = New BinaryReader(fstms)
             ' The whole image is held in memory, and ReadBytes takes an Integer count, so the
             ' length must fit one.
@@ -92,17 +92,18 @@ Partial Public Class Frmmain
             filesize = New System.IO.FileInfo(fileMini).Length
             Debug.Print("Filesize: " & Str(filesize) & " - crc32: " & GetCRC32(fileMini))
 
-            ' A file that fits in one block, up to L_max_blksize bytes, goes out as a single frame
+            ' A file shorter than one block, below L_max_blksize bytes, goes out as a single frame
             ' numbered 1 with no wait for acknowledgement: 300 bytes at 512 gives a 304-byte
-            ' frame.
-            If ((filesize < (L_max_blksize + 1)) = True) Then
+            ' frame. A file of exactly one block takes the loop below, which ends it with an empty
+            ' block.
+            If ((filesize < L_max_blksize) = True) Then
 
                 'filesize smaller then L_max_blksize -> Deblank
 
                 Dim fstms1 As System.IO.FileStream
                 Dim readblk1 As System.IO.BinaryReader
 
-                fstms1 = New System.IO.FileStream(fileMini, FileMode.Open)
+                fstms1 = New System.IO.FileStream(fileMini, FileMode.Open, FileAccess.Read)
                 readblk1 = New System.IO.BinaryReader(fstms1)
                 Dataout = readblk1.ReadBytes(fstms1.Length)
                 readblk1.Close()
@@ -201,6 +202,9 @@ Partial Public Class Frmmain
                                     GoTo SendEnd
                                 Else
                                     Debug.Print("Send Block Again " & Str(TotalBlks) & " size: " & Str(TotalBlks * L_max_blksize) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
+                                    ' Cleared, so that only a new acknowledgement ends the wait after
+                                    ' the resend.
+                                    Oacknr = 0
                                     Continue Do
                                 End If
                             End If
@@ -285,7 +289,7 @@ SendEnd:
             ReDim FileBytes(L_max_blksize - 1)
             ReDim miniframe(3)
 
-            fstms = New FileStream(fileMaxi, FileMode.Open)
+            fstms = New FileStream(fileMaxi, FileMode.Open, FileAccess.Read)
             readblk = New BinaryReader(fstms)
             FileBytes = readblk.ReadBytes(fstms.Length)
             readblk.Close()
@@ -315,14 +319,14 @@ SendEnd:
             filesize = New System.IO.FileInfo(fileMaxi).Length
             Debug.Print("Filesize: " & Str(filesize) & " - crc32: " & GetCRC32(fileMaxi))
             Debug_log("Filesize: " & Str(filesize) & " - crc32: " & GetCRC32(fileMaxi))
-            If ((filesize < (L_max_blksize + 1)) = True) Then
+            If ((filesize < L_max_blksize) = True) Then
 
                 'filesize smaller then L_max_blksize -> Deblank
 
                 Dim fstms1 As System.IO.FileStream
                 Dim readblk1 As System.IO.BinaryReader
 
-                fstms1 = New System.IO.FileStream(fileMaxi, FileMode.Open)
+                fstms1 = New System.IO.FileStream(fileMaxi, FileMode.Open, FileAccess.Read)
                 readblk1 = New System.IO.BinaryReader(fstms1)
                 Dataout = readblk1.ReadBytes(fstms1.Length)
                 readblk1.Close()
@@ -403,6 +407,7 @@ SendEnd:
                                 Else
                                     Debug.Print("Send Block Again " & Str(TotalBlks) & " size: " & Str(TotalBlks * L_max_blksize) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
                                     Debug_log("Send Block Again " & Str(TotalBlks) & " size: " & Str(TotalBlks * L_max_blksize) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
+                                    Oacknr = 0
                                     Continue Do
                                 End If
                             End If

@@ -38,7 +38,7 @@ Partial Public Class Frmmain
             Dim TrackBuf(blocklengt - 1 + 4) As Byte
             Dim test(blocklengt - 1) As Byte
             Dim Trackword(3) As Byte
-            Dim fs1 As New FileStream(fileUrecover, FileMode.Open)
+            Dim fs1 As New FileStream(fileUrecover, FileMode.Open, FileAccess.Read)
             Dim r1 As New BinaryReader(fs1)
             test = r1.ReadBytes(CInt(fs1.Length))
             r1.Close()
@@ -96,11 +96,11 @@ Partial Public Class Frmmain
             End If
             filesize = New System.IO.FileInfo(fileUrecover).Length
             Debug.Print("Filesize: " + Str(filesize) + " - crc32: " + GetCRC32(fileUrecover))
-            ' A file no larger than one block goes out as a single packet, with no wait for an
+            ' A file shorter than one block goes out as a single packet, with no wait for an
             ' acknowledgement.
-            If filesize < (blocklengt + 1) Then
-                'Block is equal or less as blocklentgt  
-                Dim bf As New FileStream(fileUrecover, FileMode.Open)
+            If filesize < blocklengt Then
+                'Block is less as blocklentgt
+                Dim bf As New FileStream(fileUrecover, FileMode.Open, FileAccess.Read)
                 Dim rbf As New BinaryReader(bf)
                 TrackBuf = rbf.ReadBytes(CInt(bf.Length))
                 rbf.Close()
@@ -118,7 +118,7 @@ Partial Public Class Frmmain
                 'send first block  
                 listenerTrace1.SendTo(Trackword, 0, Trackword.Length, SocketFlags.None, Src)
             Else
-                'Block is more as blocklentgt 
+                'Block is equal or more as blocklentgt
                 bcount = CLng(filesize / blocklengt)
                 If bcount < filesize / blocklengt Then bcount = bcount + 1
                 percent3 = 0
@@ -188,6 +188,9 @@ SendAgain:
                                 GoTo TransferEnd
                             End If
                             Debug.Print("Send Block Again " + Str(block) + " size: " + Str(block * blocklengt) + "/" + Str(filesize) + " - Sourceport: " + Str(SrcP))
+                            ' Cleared, so that only a new acknowledgement ends the wait after
+                            ' the resend.
+                            Oacknr = 0
                             GoTo SendAgain
                         End If
                     Loop
@@ -575,7 +578,8 @@ TransferEnd:
 
             crc = Mid(TxtSerial.Text, InStr(TxtSerial.Text, "==>") + 4, 8).ToUpper
             Debug.Print("CRC: " + crc)
-            ' A mismatch here does not jump to fault, so protect on still runs.
+            ' A mismatch here does not jump to fault, so protect on still runs; it only keeps the
+            ' success message from being shown.
             If crc = CRC32 Then
                 Debug.Print("CRC check OK")
                 TxtStatus.AppendText("CRC check OK  ==> " + crc + vbCrLf)
@@ -610,6 +614,7 @@ TransferEnd:
             Stap(10) = True
 
         End If
+        If Not Stap(10) Or crc <> CRC32 Then GoTo fault
         b_start_transfer = False
         MsgBox("Recovery Image installed." + vbCrLf + "Press the 'boot' button or power off - power on your UFS910", vbOKOnly Or vbInformation, Text)
 

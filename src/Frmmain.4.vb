@@ -289,6 +289,7 @@ upload_image:
                 Debug.Print("CRC check Failed !!!")
                 TxtStatus.AppendText("CRC check Failed !!!" & vbCrLf)
                 MsgBox("CRC check Failed !!!", MsgBoxStyle.Exclamation, Me.Text)
+                GoTo end_recovery
             End If
             TxtStatus.Focus()
             While Not Prompt()
@@ -419,6 +420,8 @@ upload_image:
             TxtStatus.Focus()
         End If
 
+        ' Only a run that reached the last stage is reported as installed.
+        If Not Stap(14) Then GoTo end_recovery
         b_start_transfer = False
         MsgBox("Recovery Image installed." & vbCrLf & "Press the 'boot' button or power off - power on your AT7000", MsgBoxStyle.Information, Me.Text)
 
@@ -500,7 +503,7 @@ end_recovery:
             Dim s As BinaryReader
 
 
-            MyFileStream = New System.IO.FileStream(TxtFullO.Text, IO.FileMode.Open)
+            MyFileStream = New System.IO.FileStream(TxtFullO.Text, IO.FileMode.Open, IO.FileAccess.Read)
 
             s = New BinaryReader(MyFileStream)
 
@@ -538,13 +541,13 @@ end_recovery:
 
             filesize = New System.IO.FileInfo(TxtFullO.Text).Length
             Debug.Print("Filesize: " & Str(filesize) & " - crc32: " & GetCRC32(TxtFullO.Text))
-            ' A file that fits in one block is sent as block 1 in a single packet, with no wait
+            ' A file shorter than one block is sent as block 1 in a single packet, with no wait
             ' for an ack.
-            If filesize < BlockSize + 1 Then
+            If filesize < BlockSize Then
                 Dim MyFileStream2 As System.IO.FileStream
                 Dim s2 As BinaryReader
 
-                MyFileStream2 = New System.IO.FileStream(TxtFullO.Text, IO.FileMode.Open)
+                MyFileStream2 = New System.IO.FileStream(TxtFullO.Text, IO.FileMode.Open, IO.FileAccess.Read)
 
                 s2 = New BinaryReader(MyFileStream2)
 
@@ -646,6 +649,9 @@ resend_data:
                                 GoTo time_out
                             Else
                                 Debug.Print("Send Block Again " & Str(Block) & " size: " & Str(Block * BlockSize) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
+                                ' Cleared, so that only a new acknowledgement ends the wait after
+                                ' the resend.
+                                Oacknr = 0
                                 GoTo resend_data
                             End If
                         End If

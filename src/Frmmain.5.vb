@@ -111,7 +111,7 @@ Partial Public Class Frmmain
             ' wait for an acknowledgement.
             If filesize < blocksize + 1 Then
 
-                fs = New FileStream(TxtFullO1.Text, FileMode.Open)
+                fs = New FileStream(TxtFullO1.Text, FileMode.Open, FileAccess.Read)
                 br = New BinaryReader(fs)
                 buffer = br.ReadBytes(fs.Length)
                 br.Close()
@@ -141,7 +141,7 @@ Partial Public Class Frmmain
 
                 percent6 = 0
 
-                fullfile = New FileStream(TxtFullO1.Text, FileMode.Open)
+                fullfile = New FileStream(TxtFullO1.Text, FileMode.Open, FileAccess.Read)
                 binreader = New BinaryReader(fullfile)
                 image = binreader.ReadBytes(fullfile.Length)
                 binreader.Close()
@@ -237,7 +237,9 @@ allebytessendagain:
                             End If
 
                             Debug.Print("Send Block Again " & Str(z) & " size: " & Str(z * blocksize) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
-
+                            ' Cleared, so that only a new acknowledgement ends the wait after
+                            ' the resend.
+                            Oacknr = 0
                             GoTo allebytessendagain
 
                         End If
@@ -415,7 +417,9 @@ klaar:
             setdesc(1) = "set ipaddr " & m3
             setdesc(2) = "set serverip " & m4
             setdesc(3) = "set gatewayip " & m6
-            setdesc(4) = "set ethaddr " & m7
+            ' Without a Mac-adress setdesc(4) stays empty, and the loop below skips it, so the box
+            ' keeps its own ethaddr.
+            If m7 <> "" Then setdesc(4) = "set ethaddr " & m7
             setdesc(5) = "set netmask " & m8
             setdesc(6) = "set hwnfconf 'set nwhwnet device:eth0,hwaddr:$ethaddr'"
             setdesc(7) = "set ipconf 'set netcfg $ipaddr:$serverip:$gatewayip:$netmask'"

@@ -302,6 +302,8 @@ fourthWhile:
             Stap(4) = False : Stap(5) = True
         End If
 
+        ' Only a run whose flasher step ran is reported as installed.
+        If Not Stap(5) Then GoTo Maxiexit
         Sleep(4000)
         b_start_transfer = False
 
@@ -460,9 +462,17 @@ fourthWhile:
             End If
             ' Gives the load command a head start before its output is polled.
             Sleep(500)
+            Dim t1 As DateTime = DateAndTime.Now
 
+            ' As in the Maxi install, the load has 60 seconds from t1 to end with either text.
             While Not TxtSerial.Text.Contains("Bytes transferred") And Not TxtSerial.Text.Contains("589824 bytes read")
                 Application.DoEvents()
+                If DateAndTime.Now.Subtract(t1).TotalSeconds > 60 Then
+                    TxtStatus4.AppendText(vbTab + vbTab + "Uploading image failed" + vbCrLf)
+                    MsgBox("Uploading Original U-boot failed !!!" + vbCrLf + TxtSerial.Text, MsgBoxStyle.Exclamation, Me.Text)
+                    If Serial.IsOpen Then Serial_Write(Chr(3) + vbLf)
+                    GoTo urexit
+                End If
                 If SrcP < 1024 And SrcP > 0 And SrcP <> old_SrcP And Not ChkUSBorg.Checked Then
                     old_SrcP = SrcP
                     Debug.Print("Restart upload, port number to low: " + Str(SrcP))
@@ -563,6 +573,8 @@ fourthWhile:
             Stap(4) = False : Stap(5) = True
         End If
 
+        ' Only a run whose flasher step ran is reported as installed.
+        If Not Stap(5) Then GoTo urexit
         Sleep(4000)
         b_start_transfer = False
 

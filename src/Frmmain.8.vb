@@ -378,6 +378,7 @@ Upload_:
                 Debug.Print("CRC check Failed !!!")
                 TxtStatus11.AppendText("CRC check Failed !!!" + vbNewLine)
                 MsgBox("CRC check Failed !!!", vbExclamation, Me.Text)
+                GoTo E_
             End If
             TxtStatus11.Focus()
             Do Until Prompt()
@@ -402,7 +403,7 @@ Upload_:
             For i As Integer = 0 To 5
                 TxtSerial.Text = ""
                 TxtStatus11.AppendText(bootargs(i) & n)
-                TxtStatus11.SelectionStart = TxtStatus1.TextLength
+                TxtStatus11.SelectionStart = TxtStatus11.TextLength
                 TxtStatus11.Focus()
                 Serial_Write(bootargs(i) & vbLf)
                 Do Until Prompt()
@@ -415,6 +416,8 @@ Upload_:
             Stap(8) = False
             Stap(9) = True
         End If
+        ' Only a run that reached the boot entries is reported as installed.
+        If Not Stap(9) Then GoTo E_
         b_start_transfer = False
         MsgBox("Enigma2 Image installed." & vbNewLine & "Press the 'boot' button or power off - power on your AT7000", vbInformation, Me.Text)
 ' Shared exit for both success and abort. In USB mode GroupBox11 stays disabled.
@@ -623,6 +626,7 @@ Upload_O:
             Stap(7) = False
             Stap(8) = True
         End If
+        If Not Stap(8) Then GoTo O_
         b_start_transfer = False
         MsgBox("Original Image installed." & vbNewLine & "Press the 'boot' button or power off - power on your AT7000", vbInformation, Me.Text)
 ' Shared exit for both success and abort.

@@ -411,6 +411,8 @@ T1:
             Stap(9) = False : Stap(10) = True
 
         End If
+        ' A skipped step or a flash CRC that failed ends here, before the loader can be set active.
+        If Not Stap(10) Or crc <> CRC32 Then GoTo L3
         b_start_transfer = False
         Select Case MsgBox("Mini U-boot installed." & vbCrLf & "Do you want to set it active?", MsgBoxStyle.Information + MsgBoxStyle.YesNo, Me.Text)
             Case MsgBoxResult.Yes

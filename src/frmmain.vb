@@ -83,6 +83,7 @@ Partial Public Class Frmmain
                 End If
             Else
                 Defblksize = &H200
+                ReDim inbuf(Defblksize - 1 + 4)
             End If
             ' The upload is the file plus a 128 KiB header, with boot arguments at offset 0 and
             ' the image from 128 KiB. A 3,000,000-byte file gives 3,131,072 bytes.
@@ -91,7 +92,7 @@ Partial Public Class Frmmain
             ' A file no larger than one block goes out as a single packet numbered 1, read
             ' straight from the file.
             If filesize < Defblksize + 1 Then
-                Dim B2Stream As New System.IO.FileStream(file, System.IO.FileMode.Open)
+                Dim B2Stream As New System.IO.FileStream(file, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                 Dim B2Reader As New System.IO.BinaryReader(B2Stream)
                 inbuf = B2Reader.ReadBytes(CInt(B2Stream.Length))
                 B2Reader.Close()
@@ -114,7 +115,7 @@ Partial Public Class Frmmain
                     len_total = len_total + 1
                 End If
                 percent = 0
-                Dim fs2 As New System.IO.FileStream(file, System.IO.FileMode.Open)
+                Dim fs2 As New System.IO.FileStream(file, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                 Dim r As New System.IO.BinaryReader(fs2)
                 image = r.ReadBytes(CInt(fs2.Length))
                 r.Close()
@@ -169,8 +170,8 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                     B_Timeout = False
                     ' Oacknr and b_send are only read and reset in this method, so this wait
                     ' depends on them changing elsewhere, and DoEvents gives that a chance to run.
-                    ' Leaving the loop for any reason, including the timeout or more than five
-                    ' resends, moves on to the next block and does not stop the upload.
+                    ' The timeout, b_send going False or more than five resends stop the upload at
+                    ' send_end; a second repeat of one acknowledgement moves on to the next block.
                     Do Until (Oacknr = block_nr)
                         Application.DoEvents()
                         Dim nowtime As Date = Now
@@ -179,7 +180,7 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                         If strTotalSeconds.ToString > 10.0 Then
                             B_Timeout = True
                         End If
-                        If b_send = False Or B_Timeout Then Exit Do
+                        If b_send = False Or B_Timeout Then GoTo send_end
 
                         ' An ack still carrying the previous block's number means this block did
                         ' not arrive, so it is resent. The ackback flag allows one resend per ack
@@ -195,9 +196,12 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                             End If
                             tries += 1
                             If tries > 5 Then
-                                Exit Do
+                                GoTo send_end
                             End If
                             Debug.Print("Send Block Again " & Str(block_nr) & " size: " & Str(block_nr * Defblksize) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
+                            ' Cleared, so that only a new acknowledgement ends the wait after
+                            ' the resend.
+                            Oacknr = 0
                             GoTo send_ack
                         End If
                     Loop
@@ -230,6 +234,7 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                     Debug.Print("Send ACK " & Str(block_nr - 1) & " - " & blknrstr)
                     Debug.Print("Using Port: " & Str(SrcP))
                 End If
+send_end:
                 If B_Timeout Then Debug.Print("Time-out !!!")
                 b_send = False
                 Thread.Sleep(200)
@@ -275,7 +280,7 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
             ReDim inbufAT7000(DefblksizeAT7000 - 1 + 4)
             ReDim outbufAT7000(DefblksizeAT7000 - 1)
             ReDim blkrecvAT7000(3)
-            srecvstm = New System.IO.FileStream(fileUrecAT7000, System.IO.FileMode.Open)
+            srecvstm = New System.IO.FileStream(fileUrecAT7000, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             recvbr = New System.IO.BinaryReader(srecvstm)
             outbufAT7000 = recvbr.ReadBytes(CInt(srecvstm.Length))
             recvbr.Close()
@@ -302,8 +307,8 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
             ' is just its length.
             filesize = New FileInfo(fileUrecAT7000).Length
             Debug.Print("Filesize: " & Str(filesize) & " - crc32: " & GetCRC32(fileUrecAT7000))
-            If filesize < DefblksizeAT7000 + 1 Then
-                Dim B2Stream As New System.IO.FileStream(fileUrecAT7000, System.IO.FileMode.Open)
+            If filesize < DefblksizeAT7000 Then
+                Dim B2Stream As New System.IO.FileStream(fileUrecAT7000, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                 Dim B2Reader As New System.IO.BinaryReader(B2Stream)
                 inbufAT7000 = B2Reader.ReadBytes(CInt(B2Stream.Length))
                 B2Reader.Close()
@@ -360,7 +365,7 @@ send_ackAT7000:
                         If strTotalSecondsAT7000.ToString > 65.0 Then
                             B_Timeout = True
                         End If
-                        If b_send = False Or B_Timeout Then Exit Do
+                        If b_send = False Or B_Timeout Then GoTo send_endAT7000
 
                         If Oacknr = CurrentAckAT7000 Then
                             If Oacknr < len_AT7000 Then
@@ -373,9 +378,10 @@ send_ackAT7000:
                             End If
                             tries += 1
                             If tries > 5 Then
-                                Exit Do
+                                GoTo send_endAT7000
                             End If
                             Debug.Print("Send Block Again " & Str(block_nr_AT7000) & " size: " & Str(block_nr_AT7000 * DefblksizeAT7000) & "/" & Str(filesize) & " - Sourceport: " & Str(SrcP))
+                            Oacknr = 0
                             GoTo send_ackAT7000
                         End If
                     Loop
@@ -401,6 +407,7 @@ send_ackAT7000:
                     Debug.Print("Send ACK " & Str(block_nr_AT7000 - 1) & " - " & blknrstrAT7000)
                     Debug.Print("Using Port: " & Str(SrcP))
                 End If
+send_endAT7000:
                 If B_Timeout Then Debug.Print("Time-out !!!")
                 b_send = False
                 Thread.Sleep(200)

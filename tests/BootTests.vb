@@ -16,14 +16,16 @@ Public Class BootTests
     End Sub
 
     <Fact>
-    Public Sub Set_defaults_for_internal_sata_boots_the_usb_kernels_from_sdb()
-        Using line As New BoxLine("bootcmd_1=old" & vbLf), session As New Session
+    Public Sub Set_defaults_for_internal_sata_boots_the_usb_kernels_from_sdb_and_keeps_the_box_mac_when_none_is_typed()
+        Using line As New BoxLine("bootcmd_1=old" & vbLf & "ethaddr=00:1e:b8:00:00:09" & vbLf), session As New Session
             session.Connect(line)
             session.Form.ChkSata.Checked = True
+            session.Form.TxtMac.Text = ""
             session.Click(session.Form.CmdBootdesc)
             Dim saved As String = line.SavedEnv()
             Assert.Contains("root=/dev/sdb1", saved)
             Assert.DoesNotContain("bootcmd_1=", saved)
+            Assert.Contains("ethaddr=00:1e:b8:00:00:09" & vbCrLf, saved)
         End Using
     End Sub
 

@@ -132,8 +132,9 @@ Friend Class Session
         Loop
     End Sub
 
-    ' The control's tab is shown first, and the control takes the focus, as with a mouse click.
-    Sub Click(ByVal button As Control)
+    ' The control's tab is shown first, and the control takes the focus, as with a mouse click. A
+    ' click that is still running after the deadline fails the test instead of hanging it.
+    Sub Click(ByVal button As Control, Optional ByVal deadline As Integer = 600)
         Dim page As Control = button.Parent
         Do Until page Is Nothing OrElse TypeOf page Is TabPage
             page = page.Parent
@@ -141,7 +142,11 @@ Friend Class Session
         If page IsNot Nothing Then Form.TabControl1.SelectedTab = page
         Assert.True(button.Enabled, button.Name & " is disabled")
         button.Focus()
-        CType(button, IButtonControl).PerformClick()
+        Using timer As New Windows.Forms.Timer With {.Interval = deadline * 1000}
+            AddHandler timer.Tick, Sub() Throw New TimeoutException(button.Name & " still running")
+            timer.Start()
+            CType(button, IButtonControl).PerformClick()
+        End Using
     End Sub
 
     ' A click on a control that has no PerformClick, such as the tab strip or a picture.

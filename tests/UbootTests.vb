@@ -45,15 +45,53 @@ Public Class UbootTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub Original_install_over_tftp_runs_the_flasher()
-        Dim image() As Byte = Session.Image(&H90000, flasher:=True)
-        File.WriteAllBytes(Session.ProgramFile("ubootflasherOrg.app"), image)
+    ' The box asks for 1468-byte blocks; with the 512 box ticked the server answers no option
+    ' and sends 512-byte blocks, which the box then takes.
+    <Theory>
+    <InlineData("CmdMaxiInstall", "uflasherHDbox.app", &H50000)>
+    <InlineData("CmdUrecover", "ubootflasherOrg.app", &H90000)>
+    Public Sub Maxi_and_Original_installs_send_512_byte_packets_when_ticked(ByVal button As String, ByVal name As String, ByVal length As Integer)
+        Dim image() As Byte = Session.Image(length, flasher:=True)
+        File.WriteAllBytes(Session.ProgramFile(name), image)
         Using line As New BoxLine, session As New Session
             session.Connect(line)
-            session.Click(session.Form.CmdUrecover)
-            Assert.Equal("Original U-boot 1.1.2 installed." & vbCrLf & "Your AT7000 is now booting with Original U-boot 1.1.2", session.Messages.Single())
-            Assert.Equal(image, line.Ram(&HA4000000L, image.Length))
+            session.Form.Chk512.Checked = True
+            session.Click(session.Form.Controls.Find(button, True).Single())
+            Assert.Contains(" installed." & vbCrLf, session.Messages.Single())
+            Assert.Equal(image, line.Ram(&HA4000000L, length))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Original_install_over_tftp_runs_the_flasher_from_a_read_only_file()
+        Dim image() As Byte = Session.Image(&H90000, flasher:=True)
+        Dim imageFile As String = Session.ProgramFile("ubootflasherOrg.app")
+        File.WriteAllBytes(imageFile, image)
+        ' Immutable: not even root may open it for writing.
+        Process.Start("chattr", "+i " & imageFile).WaitForExit()
+        Try
+            Using line As New BoxLine, session As New Session
+                session.Connect(line)
+                session.Click(session.Form.CmdUrecover)
+                Assert.Equal("Original U-boot 1.1.2 installed." & vbCrLf & "Your AT7000 is now booting with Original U-boot 1.1.2", session.Messages.Single())
+                Assert.Equal(image, line.Ram(&HA4000000L, image.Length))
+            End Using
+        Finally
+            Process.Start("chattr", "-i " & imageFile).WaitForExit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Original_install_from_usb_with_a_file_of_another_size_stops_after_a_minute()
+        File.WriteAllBytes(Session.ProgramFile("ubootflasherOrg.app"), Session.Image(&H90000, flasher:=True))
+        Using line As New BoxLine, session As New Session
+            line.PutOnUsb("ubootflasherOrg.app", Session.Image(&H80000, flasher:=True))
+            session.Connect(line)
+            session.Form.ChkUSBorg.Checked = True
+            session.Click(session.Form.CmdUrecover, deadline:=120)
+            Assert.StartsWith("Uploading Original U-boot failed !!!", session.Messages.Single())
+            Assert.Contains("524288 bytes read", session.Messages.Single())
+            Assert.True(session.Form.CmdUrecover.Enabled)
         End Using
     End Sub
 End Class

@@ -15,7 +15,7 @@ Public Class UbootTests
     End Sub
 
     <Fact>
-    Public Sub Maxi_install_over_tftp_runs_the_flasher_and_logs_it()
+    Public Sub Maxi_install_over_tftp_runs_the_flasher_and_logs_it_and_a_later_one_without_a_prompt_is_not_reported()
         Dim image() As Byte = Session.Image(&H50000, flasher:=True)
         File.WriteAllBytes(Session.ProgramFile("uflasherHDbox.app"), image)
         Using line As New BoxLine, session As New Session
@@ -25,6 +25,12 @@ Public Class UbootTests
             Assert.Equal(image, line.Ram(&HA4000000L, image.Length))
             Assert.Contains("ready with flashing uboot", session.Form.TxtSerial.Text)
             Assert.Contains("Uploading image using TFTP", File.ReadAllText(Session.ProgramFile("debug.log")))
+            ' The flasher restarted the box, which boots without a prompt: an install from USB now
+            ' runs no step, and is not reported as installed.
+            Session.WaitFor(Function() session.Form.TxtSerial.Text.Contains("Starting kernel"))
+            session.Form.ChkUSBmaxi.Checked = True
+            session.Click(session.Form.CmdMaxiInstall)
+            Assert.Single(session.Messages)
         End Using
     End Sub
 
@@ -63,7 +69,7 @@ Public Class UbootTests
     End Sub
 
     <Fact>
-    Public Sub Original_install_over_tftp_runs_the_flasher_from_a_read_only_file()
+    Public Sub Original_install_over_tftp_runs_the_flasher_from_a_read_only_file_and_a_later_one_without_a_prompt_is_not_reported()
         Dim image() As Byte = Session.Image(&H90000, flasher:=True)
         Dim imageFile As String = Session.ProgramFile("ubootflasherOrg.app")
         File.WriteAllBytes(imageFile, image)
@@ -75,6 +81,10 @@ Public Class UbootTests
                 session.Click(session.Form.CmdUrecover)
                 Assert.Equal("Original U-boot 1.1.2 installed." & vbCrLf & "Your AT7000 is now booting with Original U-boot 1.1.2", session.Messages.Single())
                 Assert.Equal(image, line.Ram(&HA4000000L, image.Length))
+                Session.WaitFor(Function() session.Form.TxtSerial.Text.Contains("Starting kernel"))
+                session.Form.ChkUSBorg.Checked = True
+                session.Click(session.Form.CmdUrecover)
+                Assert.Single(session.Messages)
             End Using
         Finally
             Process.Start("chattr", "-i " & imageFile).WaitForExit()

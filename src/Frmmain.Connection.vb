@@ -25,15 +25,15 @@ Partial Public Class Frmmain
         Bevestig()
     End Sub
 
-    Private Sub BevestigTrace2(ByVal value As Integer)
+    Private Sub Trace_mini(ByVal value As Integer)
         Bevestig_mini()
     End Sub
 
-    Private Sub BevestigTrace3(ByVal value As Integer)
+    Private Sub Trace_maxi(ByVal value As Integer)
         Bevestig_maxi()
     End Sub
 
-    Private Sub Trace3(ByVal value As Integer)
+    Private Sub Trace_original(ByVal value As Integer)
         Bevestig_original()
     End Sub
 
@@ -41,11 +41,11 @@ Partial Public Class Frmmain
         Bevestig_AT7000()
     End Sub
 
-    Private Sub Trace6(ByVal value As Integer)
+    Private Sub Trace_E2flash(ByVal value As Integer)
         Bevestig_E2flash()
     End Sub
 
-    Private Sub percent_Label25(ByVal value As Integer)
+    Private Sub Trace_Orgflash(ByVal value As Integer)
         Bevestig_Orgflash()
     End Sub
 
@@ -95,8 +95,8 @@ Partial Public Class Frmmain
         Try
             Serial = New IO.Ports.SerialPort(CmbPort.Text, 115200, IO.Ports.Parity.None, 8, IO.Ports.StopBits.One)
             Serial.Open()
-            listenerTrace1 = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
-            listenerTrace1.Bind(New IPEndPoint(IPAddress.Any, 69))
+            tftpListener = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
+            tftpListener.Bind(New IPEndPoint(IPAddress.Any, 69))
         Catch ex As Exception
             Disconnect()
             MsgBox("Connect failed !!!" & n & n & ex.Message, MsgBoxStyle.Exclamation, Text)
@@ -104,7 +104,7 @@ Partial Public Class Frmmain
         End Try
         TxtSerial.Text = ""
         Dim port As IO.Ports.SerialPort = Serial
-        Dim listener As Socket = listenerTrace1
+        Dim listener As Socket = tftpListener
         Dim reader As New Thread(Sub() Serial_Read(port))
         reader.IsBackground = True
         reader.Start()
@@ -127,7 +127,7 @@ Partial Public Class Frmmain
         B_Connect = False
         b_Connected = False
         If Serial IsNot Nothing Then Serial.Close()
-        If listenerTrace1 IsNot Nothing Then listenerTrace1.Close()
+        If tftpListener IsNot Nothing Then tftpListener.Close()
         CmdStart.Text = "Connect"
         Enable_box_controls(False)
     End Sub

@@ -71,7 +71,7 @@ Partial Class Frmmain
         Me.Label2 = New System.Windows.Forms.Label
         Me.TxtIp = New System.Windows.Forms.TextBox
         Me.Label1 = New System.Windows.Forms.Label
-        Me.CmdSelRecoveryImage = New System.Windows.Forms.TabPage
+        Me.TabPageRecovery = New System.Windows.Forms.TabPage
         Me.GroupBox2 = New System.Windows.Forms.GroupBox
         Me.Label29 = New System.Windows.Forms.Label
         Me.ChkUSBrecovery = New System.Windows.Forms.CheckBox
@@ -186,7 +186,7 @@ Partial Class Frmmain
         Me.GroupBox8.SuspendLayout()
         CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.GroupBox9.SuspendLayout()
-        Me.CmdSelRecoveryImage.SuspendLayout()
+        Me.TabPageRecovery.SuspendLayout()
         Me.GroupBox2.SuspendLayout()
         Me.TabPage2.SuspendLayout()
         Me.GroupBox3.SuspendLayout()
@@ -349,7 +349,7 @@ Partial Class Frmmain
         'TabControl1
         '
         Me.TabControl1.Controls.Add(Me.TabPage1)
-        Me.TabControl1.Controls.Add(Me.CmdSelRecoveryImage)
+        Me.TabControl1.Controls.Add(Me.TabPageRecovery)
         Me.TabControl1.Controls.Add(Me.TabPage2)
         Me.TabControl1.Controls.Add(Me.TabPage3)
         Me.TabControl1.Controls.Add(Me.TabPage4)
@@ -692,16 +692,16 @@ Partial Class Frmmain
         Me.Label1.TabIndex = 20
         Me.Label1.Text = "IP-adress"
         '
-        'CmdSelRecoveryImage
+        'TabPageRecovery
         '
-        Me.CmdSelRecoveryImage.Controls.Add(Me.GroupBox2)
-        Me.CmdSelRecoveryImage.Location = New System.Drawing.Point(4, 22)
-        Me.CmdSelRecoveryImage.Name = "CmdSelRecoveryImage"
-        Me.CmdSelRecoveryImage.Padding = New System.Windows.Forms.Padding(3)
-        Me.CmdSelRecoveryImage.Size = New System.Drawing.Size(723, 367)
-        Me.CmdSelRecoveryImage.TabIndex = 1
-        Me.CmdSelRecoveryImage.Text = "Recovery Image"
-        Me.CmdSelRecoveryImage.UseVisualStyleBackColor = True
+        Me.TabPageRecovery.Controls.Add(Me.GroupBox2)
+        Me.TabPageRecovery.Location = New System.Drawing.Point(4, 22)
+        Me.TabPageRecovery.Name = "TabPageRecovery"
+        Me.TabPageRecovery.Padding = New System.Windows.Forms.Padding(3)
+        Me.TabPageRecovery.Size = New System.Drawing.Size(723, 367)
+        Me.TabPageRecovery.TabIndex = 1
+        Me.TabPageRecovery.Text = "Recovery Image"
+        Me.TabPageRecovery.UseVisualStyleBackColor = True
         '
         'GroupBox2
         '
@@ -1815,7 +1815,7 @@ Partial Class Frmmain
         CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
         Me.GroupBox9.ResumeLayout(False)
         Me.GroupBox9.PerformLayout()
-        Me.CmdSelRecoveryImage.ResumeLayout(False)
+        Me.TabPageRecovery.ResumeLayout(False)
         Me.GroupBox2.ResumeLayout(False)
         Me.GroupBox2.PerformLayout()
         Me.TabPage2.ResumeLayout(False)
@@ -1884,7 +1884,7 @@ Partial Class Frmmain
     Friend WithEvents TxtSerial As System.Windows.Forms.RichTextBox
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
     Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
-    Friend WithEvents CmdSelRecoveryImage As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageRecovery As System.Windows.Forms.TabPage
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents CmdInstall As System.Windows.Forms.Button

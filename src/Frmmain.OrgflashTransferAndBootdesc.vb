@@ -18,7 +18,7 @@ Partial Public Class Frmmain
 #Region "Bevestig_Orgflash"
     ''' <summary>
     ''' Sends the image to the box as numbered UDP blocks, waiting for each block's acknowledgement
-    ''' before the next. Called off the UI thread, it only passes percent6 to percent_Label25 and
+    ''' before the next. Called off the UI thread, it only passes percent6 to Trace_Orgflash and
     ''' sends nothing.
     ''' </summary>
     Private Sub Bevestig_Orgflash()
@@ -36,8 +36,8 @@ Partial Public Class Frmmain
 
         Dim buffer() As Byte
         Dim data() As Byte
-        Dim ack As Byte()
-        Dim BoodescryboxStr As String
+        Dim miniframe As Byte()
+        Dim L_blksize_string As String
 
         Dim fs As FileStream
         Dim br As BinaryReader
@@ -47,15 +47,15 @@ Partial Public Class Frmmain
 
         Dim fullfile As FileStream
         Dim binreader As BinaryReader
-        Dim fulldata() As Boolean
+        Dim b_ACKresend() As Boolean
         Dim z As Integer
 
         Dim Difference As TimeSpan
         Dim Seconds As Double
-        Dim Laststance As Long
+        Dim LastACK As Long
 
         If Me.Label25.InvokeRequired Then
-            Dim d As New DelegateTrace6(AddressOf percent_Label25)
+            Dim d As New DelegateTrace6(AddressOf Trace_Orgflash)
             Me.Label25.Invoke(d, New Object() {percent6})
         Else
 
@@ -77,7 +77,7 @@ Partial Public Class Frmmain
             ' one block of payload; 512-byte blocks give 516-byte packets.
             ReDim buffer(blocksize - 1 + 4)
             ReDim data(blocksize - 1)
-            ReDim ack(3)
+            ReDim miniframe(3)
 
             Thread.Sleep(200)
 
@@ -86,14 +86,14 @@ Partial Public Class Frmmain
                 ' decimal digits in ASCII and a closing zero byte. Only 3- and 4-digit sizes fill
                 ' in that message; any other length sends the two-byte array as declared.
                 If Not L_Blksize = 0 Then 'as blocksize is detected set it:
-                    BoodescryboxStr = Trim$(Str$(L_Blksize))
-                    Dim req_bootzone_length(0 To 1) As Byte
-                    If Len(BoodescryboxStr) = 4 Then
-                        req_bootzone_length = {&H0, &H6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, &H0, Asc(Mid$(BoodescryboxStr, 1, 1)), Asc(Mid$(BoodescryboxStr, 2, 1)), Asc(Mid$(BoodescryboxStr, 3, 1)), Asc(Mid$(BoodescryboxStr, 4, 1)), &H0}
-                    ElseIf Len(BoodescryboxStr) = 3 Then
-                        req_bootzone_length = {&H0, &H6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, &H0, Asc(Mid$(BoodescryboxStr, 1, 1)), Asc(Mid$(BoodescryboxStr, 2, 1)), Asc(Mid$(BoodescryboxStr, 3, 1)), &H0}
+                    L_blksize_string = Trim$(Str$(L_Blksize))
+                    Dim Bytes_blksize(0 To 1) As Byte
+                    If Len(L_blksize_string) = 4 Then
+                        Bytes_blksize = {&H0, &H6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, &H0, Asc(Mid$(L_blksize_string, 1, 1)), Asc(Mid$(L_blksize_string, 2, 1)), Asc(Mid$(L_blksize_string, 3, 1)), Asc(Mid$(L_blksize_string, 4, 1)), &H0}
+                    ElseIf Len(L_blksize_string) = 3 Then
+                        Bytes_blksize = {&H0, &H6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, &H0, Asc(Mid$(L_blksize_string, 1, 1)), Asc(Mid$(L_blksize_string, 2, 1)), Asc(Mid$(L_blksize_string, 3, 1)), &H0}
                     End If
-                    listenerTrace1.SendTo(req_bootzone_length, 0, req_bootzone_length.Length, SocketFlags.None, endpntr)
+                    tftpListener.SendTo(Bytes_blksize, 0, Bytes_blksize.Length, SocketFlags.None, endpntr)
                 End If
             Else
                 ' The ticked 512 box skips the announcement and uses 512-byte blocks.
@@ -118,17 +118,17 @@ Partial Public Class Frmmain
                 fs.Dispose()
 
 
-                ack = New Byte(buffer.Length + 3) {}
+                miniframe = New Byte(buffer.Length + 3) {}
 
-                ack(0) = 0
-                ack(1) = 3
-                ack(2) = 0
-                ack(3) = z
+                miniframe(0) = 0
+                miniframe(1) = 3
+                miniframe(2) = 0
+                miniframe(3) = z
                 For i = 0 To buffer.Length - 1
-                    ack(i + 4) = buffer(i)
+                    miniframe(i + 4) = buffer(i)
                 Next
 
-                listenerTrace1.SendTo(ack, 0, ack.Length, SocketFlags.None, endpntr)
+                tftpListener.SendTo(miniframe, 0, miniframe.Length, SocketFlags.None, endpntr)
 
             Else
 
@@ -152,9 +152,9 @@ Partial Public Class Frmmain
 
                 ' This is indexed by acknowledged block number and marks the numbers that have
                 ' already caused a resend.
-                ReDim fulldata(CInt(Blocks))
+                ReDim b_ACKresend(CInt(Blocks))
 
-                Laststance = 1
+                LastACK = 1
 
                 CRC32 = GetCRC32_bootarg(data)
 
@@ -192,7 +192,7 @@ Partial Public Class Frmmain
 
 allebytessendagain:
 
-                    listenerTrace1.SendTo(buffer, 0, buffer.Length, SocketFlags.None, endpntr)
+                    tftpListener.SendTo(buffer, 0, buffer.Length, SocketFlags.None, endpntr)
 
                     t1 = Now
                     B_Timeout = False
@@ -214,16 +214,16 @@ allebytessendagain:
                         If b_send = False Or B_Timeout = True Then GoTo klaar
 
                         ' If the box keeps acknowledging the previous block, the current block is
-                        ' taken as lost and sent again. fulldata allows that resend only once per
+                        ' taken as lost and sent again. b_ACKresend allows that resend only once per
                         ' acknowledged number; a second repeat leaves the wait and moves on to the
                         ' next block.
-                        If Oacknr = Laststance Then
+                        If Oacknr = LastACK Then
 
                             If Oacknr < Blocks Then
-                                ' The Oacknr < Blocks check keeps the index inside fulldata, which
+                                ' The Oacknr < Blocks check keeps the index inside b_ACKresend, which
                                 ' runs from 0 to Blocks.
-                                If Not fulldata(CInt(Oacknr)) Then
-                                    fulldata(CInt(Oacknr)) = True
+                                If Not b_ACKresend(CInt(Oacknr)) Then
+                                    b_ACKresend(CInt(Oacknr)) = True
                                 Else
                                     Debug.Print("Don't Send Block " & Str(z) & " again because was already sent")
                                     Exit Do
@@ -246,12 +246,12 @@ allebytessendagain:
 
                     Loop
 
-                    Laststance = z
+                    LastACK = z
 
 
                     counter = 0
                     ' Oacknr is cleared before the next block is sent. Otherwise it would still
-                    ' equal Laststance, and the wait loop would resend the next block at once,
+                    ' equal LastACK, and the wait loop would resend the next block at once,
                     ' before the box had a chance to reply.
                     Oacknr = 0
 
@@ -268,7 +268,7 @@ allebytessendagain:
                     bericht(1) = 3
                     bericht(2) = Int("&h" & Mid(HexS, 1, 2))
                     bericht(3) = Int("&h" & Mid(HexS, 3, 2))
-                    listenerTrace1.SendTo(bericht, 0, bericht.Length, SocketFlags.None, endpntr)
+                    tftpListener.SendTo(bericht, 0, bericht.Length, SocketFlags.None, endpntr)
                     Debug.Print("Send ACK " & Str(z) & " - " & HexS)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
@@ -300,9 +300,9 @@ klaar:
         Dim n As Integer
         Dim k As Integer
         Dim setdesc() As String
-        Dim temp As String
-        Dim tmp As String
-        Dim m3 As String, m4 As String, m5 As String, m6 As String, m7 As String, m8 As String
+        Dim envname As String
+        Dim defaultBoot As String
+        Dim ipaddr As String, serverip As String, gatewayip As String, ethaddr As String, netmask As String
 
         CmdBootdesc.Enabled = False
 
@@ -320,33 +320,32 @@ klaar:
 
         ReDim setdesc(50)
 
-        m3 = IP_adres(Trim$(TxtIp.Text))
-        m4 = IP_adres(Trim$(TxtServerip.Text))
-        m5 = IP_adres(Trim$(TxtGateway.Text))
-        m6 = IP_adres(Trim$(TxtGateway.Text))
-        m7 = IP_adres(Trim$(TxtMac.Text))
-        m8 = IP_adres(Trim$(TxtSubmask.Text))
+        ipaddr = IP_adres(Trim$(TxtIp.Text))
+        serverip = IP_adres(Trim$(TxtServerip.Text))
+        gatewayip = IP_adres(Trim$(TxtGateway.Text))
+        ethaddr = IP_adres(Trim$(TxtMac.Text))
+        netmask = IP_adres(Trim$(TxtSubmask.Text))
 
         ' set default-boot field on toawait prompt for default start
-        tmp = "0"
+        defaultBoot = "0"
         If RadioButton2.Checked = True Then
-            tmp = "9"
+            defaultBoot = "9"
         ElseIf RadioButton3.Checked = True Then
-            tmp = "1"
+            defaultBoot = "1"
         ElseIf RadioButton4.Checked = True Then
-            tmp = "2"
+            defaultBoot = "2"
         ElseIf RadioButton5.Checked = True Then
-            tmp = "3"
+            defaultBoot = "3"
         ElseIf RadioButton6.Checked = True Then
-            tmp = "4"
+            defaultBoot = "4"
         ElseIf RadioButton7.Checked = True Then
-            tmp = "5"
+            defaultBoot = "5"
         ElseIf RadioButton8.Checked = True Then
-            tmp = "6"
+            defaultBoot = "6"
         ElseIf RadioButton9.Checked = True Then
-            tmp = "7"
+            defaultBoot = "7"
         ElseIf RadioButton10.Checked = True Then
-            tmp = "8"
+            defaultBoot = "8"
         End If
 
         If ChkCustom.Checked = True Then
@@ -374,11 +373,11 @@ klaar:
                 Dim inx As Integer
                 inx = InStr(Cbootargs(n), "=")
                 If inx > 0 Then
-                    temp = Trim(Mid$(Cbootargs(n), 1, inx - 1))
+                    envname = Trim(Mid$(Cbootargs(n), 1, inx - 1))
                     ' Remove crap
-                    temp = temp.Replace(vbLf, "")
+                    envname = envname.Replace(vbLf, "")
 
-                    setdesc(n) = "set " & temp & " " & "'" & Trim(Mid$(Cbootargs(n), inx + 1)) & "'"
+                    setdesc(n) = "set " & envname & " " & "'" & Trim(Mid$(Cbootargs(n), inx + 1)) & "'"
                 Else
                     setdesc(n) = ""
                 End If
@@ -414,13 +413,13 @@ klaar:
                 Application.DoEvents()
             Loop
         Else
-            setdesc(1) = "set ipaddr " & m3
-            setdesc(2) = "set serverip " & m4
-            setdesc(3) = "set gatewayip " & m6
+            setdesc(1) = "set ipaddr " & ipaddr
+            setdesc(2) = "set serverip " & serverip
+            setdesc(3) = "set gatewayip " & gatewayip
             ' Without a Mac-adress setdesc(4) stays empty, and the loop below skips it, so the box
             ' keeps its own ethaddr.
-            If m7 <> "" Then setdesc(4) = "set ethaddr " & m7
-            setdesc(5) = "set netmask " & m8
+            If ethaddr <> "" Then setdesc(4) = "set ethaddr " & ethaddr
+            setdesc(5) = "set netmask " & netmask
             setdesc(6) = "set hwnfconf 'set nwhwnet device:eth0,hwaddr:$ethaddr'"
             setdesc(7) = "set ipconf 'set netcfg $ipaddr:$serverip:$gatewayip:$netmask'"
             ' Single quotes store the $ references unexpanded, so they pick up the values set
@@ -463,7 +462,7 @@ klaar:
                 setdesc(38) = "set bootargs_8"
                 ' bootcmd reads default and menutimeout when it runs bootmenu. The timeout is sent
                 ' exactly as typed.
-                setdesc(39) = "set default " & tmp
+                setdesc(39) = "set default " & defaultBoot
                 setdesc(40) = "set menutimeout " & TxtMenuTimeout.Text
                 setdesc(41) = "saveenv"
             Else
@@ -498,7 +497,7 @@ klaar:
                 setdesc(36) = "set bootdesc_9 '---e2-flash---'"
                 setdesc(37) = "set bootcmd_9 'run bootargs_9;bootm a0040000'"
                 setdesc(38) = "set bootargs_9 'set bootargs console=ttyAS1,115200 root=/dev/mtdblock2 rw mem=128m ip=${ipaddr}:${serverip}:${gatewayip}:${netmask}:at7000:eth0:off coprocessor_mem=4m@0x10000000,4m@0x10400000 rootdelay=0 nwhwconf=device:eth0,hwaddr:${ethaddr} init=/bin/devinit'"
-                setdesc(39) = "set default " & tmp
+                setdesc(39) = "set default " & defaultBoot
                 setdesc(40) = "set menutimeout " & TxtMenuTimeout.Text
                 setdesc(41) = "saveenv"
             End If

@@ -17,11 +17,11 @@ Partial Public Class Frmmain
     Private WithEvents Serial As System.IO.Ports.SerialPort
 
     Private Sub Bevestig_original()
-        ' Off the UI thread this only passes percent3 to Trace3; the transfer itself runs only
-        ' when called on the UI thread.
+        ' Off the UI thread this only passes percent3 to Trace_original; the transfer itself runs
+        ' only when called on the UI thread.
         If Label19.InvokeRequired Then
-            Dim Trace As New DelegateTrace3(AddressOf Trace3)
-            Label19.Invoke(Trace, New Object() {percent3})
+            Dim d As New DelegateTrace3(AddressOf Trace_original)
+            Label19.Invoke(d, New Object() {percent3})
         Else
             Dim ackmsg(3) As Byte
             Dim block As Integer = 1
@@ -29,18 +29,18 @@ Partial Public Class Frmmain
             Dim blocklengt As Integer = 512
             Dim Timeout As Integer = 10
             Dim retries As Integer = 0
-            Dim FTP03_remoteString As String = Trim(TxtIp.Text)
-            Dim FTP02_remoteIP As IPAddress = IPAddress.Parse(FTP03_remoteString)
-            Dim Src As IPEndPoint = New IPEndPoint(FTP02_remoteIP, SrcP)
+            Dim remoteString As String = Trim(TxtIp.Text)
+            Dim remoteIP As IPAddress = IPAddress.Parse(remoteString)
+            Dim Src As IPEndPoint = New IPEndPoint(remoteIP, SrcP)
             Debug.Print("Sourceport: " + Str(SrcP))
             ' A nonzero L_Blksize replaces the default 512.
             If (Not (L_Blksize) = blocklengt And Not (L_Blksize) = 0) Then blocklengt = CInt(L_Blksize)
-            Dim TrackBuf(blocklengt - 1 + 4) As Byte
-            Dim test(blocklengt - 1) As Byte
-            Dim Trackword(3) As Byte
+            Dim Dataout(blocklengt - 1 + 4) As Byte
+            Dim FileBytes(blocklengt - 1) As Byte
+            Dim miniframe(3) As Byte
             Dim fs1 As New FileStream(fileUrecover, FileMode.Open, FileAccess.Read)
             Dim r1 As New BinaryReader(fs1)
-            test = r1.ReadBytes(CInt(fs1.Length))
+            FileBytes = r1.ReadBytes(CInt(fs1.Length))
             r1.Close()
             fs1.Dispose()
             System.Threading.Thread.Sleep(200)
@@ -88,11 +88,11 @@ Partial Public Class Frmmain
                         BlkSz2(13) = 0
                         BlkSz1 = BlkSz2
                     End If
-                    listenerTrace1.SendTo(BlkSz1, 0, BlkSz1.Length, SocketFlags.None, Src)
+                    tftpListener.SendTo(BlkSz1, 0, BlkSz1.Length, SocketFlags.None, Src)
                 End If
             Else
                 blocklengt = 512
-                ReDim TrackBuf(blocklengt - 1 + 4)
+                ReDim Dataout(blocklengt - 1 + 4)
             End If
             filesize = New System.IO.FileInfo(fileUrecover).Length
             Debug.Print("Filesize: " + Str(filesize) + " - crc32: " + GetCRC32(fileUrecover))
@@ -102,21 +102,21 @@ Partial Public Class Frmmain
                 'Block is less as blocklentgt
                 Dim bf As New FileStream(fileUrecover, FileMode.Open, FileAccess.Read)
                 Dim rbf As New BinaryReader(bf)
-                TrackBuf = rbf.ReadBytes(CInt(bf.Length))
+                Dataout = rbf.ReadBytes(CInt(bf.Length))
                 rbf.Close()
                 bf.Dispose()
                 ' Room for the payload plus the four header bytes.
-                ReDim Trackword(TrackBuf.Length - 1 + 3 + 1)
+                ReDim miniframe(Dataout.Length - 1 + 3 + 1)
                 ' Header is opcode 3 (TFTP DATA) followed by the block number.
-                Trackword(0) = 0
-                Trackword(1) = 3
-                Trackword(2) = 0
-                Trackword(3) = CByte(block)
-                For l = 0 To TrackBuf.Length - 1
-                    Trackword(l + 4) = TrackBuf(l)
+                miniframe(0) = 0
+                miniframe(1) = 3
+                miniframe(2) = 0
+                miniframe(3) = CByte(block)
+                For l = 0 To Dataout.Length - 1
+                    miniframe(l + 4) = Dataout(l)
                 Next
                 'send first block  
-                listenerTrace1.SendTo(Trackword, 0, Trackword.Length, SocketFlags.None, Src)
+                tftpListener.SendTo(miniframe, 0, miniframe.Length, SocketFlags.None, Src)
             Else
                 'Block is equal or more as blocklentgt
                 bcount = CLng(filesize / blocklengt)
@@ -125,7 +125,7 @@ Partial Public Class Frmmain
                 Dim restartblock(bcount) As Boolean
                 Dim Oacklast As Long = 1
                 ' Create CRC32 from image in memory
-                CRC32 = GetCRC32_bootarg(test)
+                CRC32 = GetCRC32_bootarg(FileBytes)
                 Debug.Print("Memory CRC32: " + CRC32)
                 Dim StrBLcknr As String
                 'Send block 
@@ -137,24 +137,24 @@ Partial Public Class Frmmain
                     Dim lastbytes As Integer
                     If block = bcount Then
                         ' Only the final block is shorter. For 1300 bytes in 512-byte blocks,
-                        ' block 3 carries 1300 - 1024 = 276 bytes and TrackBuf is resized to 280.
-                        lastbytes = test.Length - ((block - 1) * blocklengt)
-                        ReDim TrackBuf(lastbytes - 1 + 4)
-                        System.Buffer.BlockCopy(test, (block - 1) * blocklengt, TrackBuf, 4, lastbytes)
+                        ' block 3 carries 1300 - 1024 = 276 bytes and Dataout is resized to 280.
+                        lastbytes = FileBytes.Length - ((block - 1) * blocklengt)
+                        ReDim Dataout(lastbytes - 1 + 4)
+                        System.Buffer.BlockCopy(FileBytes, (block - 1) * blocklengt, Dataout, 4, lastbytes)
                         Debug.Print("Lastbytes: " + Str(lastbytes))
                     Else
-                        System.Buffer.BlockCopy(test, (block - 1) * blocklengt, TrackBuf, 4, blocklengt)
+                        System.Buffer.BlockCopy(FileBytes, (block - 1) * blocklengt, Dataout, 4, blocklengt)
                     End If
                     ' Block numbers go out as two big-endian bytes taken from four hex digits. For
                     ' example, block 300 gives "012C", which becomes bytes 0x01 and 0x2C. Numbers
                     ' therefore fit only up to 65535.
                     StrBLcknr = Hex(block).ToString.PadLeft(4, CChar("0"))
-                    TrackBuf(0) = 0
-                    TrackBuf(1) = 3
-                    TrackBuf(2) = Int("&h" & Mid(StrBLcknr, 1, 2))
-                    TrackBuf(3) = Int("&h" & Mid(StrBLcknr, 3, 2))
+                    Dataout(0) = 0
+                    Dataout(1) = 3
+                    Dataout(2) = Int("&h" & Mid(StrBLcknr, 1, 2))
+                    Dataout(3) = Int("&h" & Mid(StrBLcknr, 3, 2))
 SendAgain:
-                    listenerTrace1.SendTo(TrackBuf, 0, TrackBuf.Length, SocketFlags.None, Src)
+                    tftpListener.SendTo(Dataout, 0, Dataout.Length, SocketFlags.None, Src)
                     Dim startTime As System.DateTime = Now
                     B_Timeout = False
                     ' Waits for the acknowledgement of this block, which arrives in Oacknr from
@@ -204,14 +204,14 @@ SendAgain:
                 ' sends a four-byte header with that next number and no payload, so a data packet
                 ' shorter than the block size still follows. When the last block was short, that
                 ' block already ended the transfer and nothing more is sent.
-                If TrackBuf.Length = (blocklengt + 4) Then
+                If Dataout.Length = (blocklengt + 4) Then
                     ' Done send ACK 
                     StrBLcknr = Hex(block).ToString.PadLeft(4, CChar("0"))
                     ackmsg(0) = 0
                     ackmsg(1) = 3
                     ackmsg(2) = Int("&h" & Mid(StrBLcknr, 1, 2))
                     ackmsg(3) = Int("&h" & Mid(StrBLcknr, 3, 2))
-                    listenerTrace1.SendTo(ackmsg, 0, ackmsg.Length, SocketFlags.None, Src)
+                    tftpListener.SendTo(ackmsg, 0, ackmsg.Length, SocketFlags.None, Src)
                     Debug.Print("Send ACK " + Str(block) + " - " + StrBLcknr)
                     Debug.Print("Using Port: " + Str(SrcP))
                 Else

@@ -451,16 +451,16 @@ end_recovery:
     End Sub
     '---------------------------------------------
     Private Sub Bevestig_E2flash()
-        ' Off the UI thread, only percent5 is handed to Trace6 and no data is sent. The transfer
-        ' body runs only on the UI thread, because it writes Label21 and pumps DoEvents while
-        ' waiting.
+        ' Off the UI thread, only percent5 is handed to Trace_E2flash and no data is sent.
+        ' The transfer body runs only on the UI thread, because it writes Label21 and pumps DoEvents
+        ' while waiting.
         If Label21.InvokeRequired Then
-            Dim d As New DelegateTrace6(AddressOf Trace6)
+            Dim d As New DelegateTrace6(AddressOf Trace_E2flash)
             Me.Label21.Invoke(d, New Object() {percent5})
         Else
 
 
-            Dim sendBuff2() As Byte
+            Dim FileBytes() As Byte
             Dim txtInput As String
 
             Dim SendBuff3(3) As Byte
@@ -469,14 +469,14 @@ end_recovery:
 
             Dim z As Integer
             Dim rep As Integer
-            Dim origD As New DateTime
+            Dim dtStart As New DateTime
             Dim Block As Integer
             Dim Startblock As Long
             Dim BlockSize As Integer
             Dim TimeoutSecond As Integer
             Dim Sendtime As Double
             Dim tim As String
-            Dim bytes2() As Byte
+            Dim Bytes_blksize() As Byte
             Dim sendArrayCheck() As Boolean
 
             Block = 1
@@ -495,7 +495,7 @@ end_recovery:
             ' Each packet is a 4-byte header followed by up to BlockSize data bytes. A nonzero
             ' L_Blksize replaces the 512 default.
             ReDim sendBuff(BlockSize + 4 - 1)
-            ReDim sendBuff2(BlockSize - 1)
+            ReDim FileBytes(BlockSize - 1)
             ReDim SendBuff3(3)
 
 
@@ -507,7 +507,7 @@ end_recovery:
 
             s = New BinaryReader(MyFileStream)
 
-            sendBuff2 = s.ReadBytes(MyFileStream.Length)
+            FileBytes = s.ReadBytes(MyFileStream.Length)
             'BUFFER MET INHOUD FILE
             s.Close()
             MyFileStream.Dispose()
@@ -519,19 +519,19 @@ end_recovery:
 
                     blksize = Trim(Str(L_Blksize))
 
-                    ReDim bytes2(1)
+                    ReDim Bytes_blksize(1)
 
                     ' Answers the client's option request with opcode 6 and the block size as
                     ' ASCII digits, each field ending in a zero byte. Only 3- and 4-digit sizes
                     ' are built here.
                     If Len(blksize) = 4 Then
-                        bytes2 = {0, 6, 98, 108, 107, 115, 105, 122, 101, 0, (Asc(Mid(blksize, 1, 1))), (Asc(Mid(blksize, 2, 1))), (Asc(Mid(blksize, 3, 1))), (Asc(Mid(blksize, 4, 1))), 0}
+                        Bytes_blksize = {0, 6, 98, 108, 107, 115, 105, 122, 101, 0, (Asc(Mid(blksize, 1, 1))), (Asc(Mid(blksize, 2, 1))), (Asc(Mid(blksize, 3, 1))), (Asc(Mid(blksize, 4, 1))), 0}
 
                     ElseIf Len(blksize) = 3 Then
-                        bytes2 = {0, 6, 98, 108, 107, 115, 105, 122, 101, 0, (Asc(Mid(blksize, 1, 1))), (Asc(Mid(blksize, 2, 1))), (Asc(Mid(blksize, 3, 1))), 0}
+                        Bytes_blksize = {0, 6, 98, 108, 107, 115, 105, 122, 101, 0, (Asc(Mid(blksize, 1, 1))), (Asc(Mid(blksize, 2, 1))), (Asc(Mid(blksize, 3, 1))), 0}
 
                     End If
-                    listenerTrace1.SendTo(bytes2, 0, bytes2.Length, SocketFlags.None, ReceivePoint1)
+                    tftpListener.SendTo(Bytes_blksize, 0, Bytes_blksize.Length, SocketFlags.None, ReceivePoint1)
                 End If
 
             Else
@@ -565,7 +565,7 @@ end_recovery:
                 For z = 0 To sendBuff3.Length - 1
                     Buffer(z + 4) = sendBuff3(z)
                 Next
-                listenerTrace1.SendTo(Buffer, 0, Buffer.Length, SocketFlags.None, ReceivePoint1)
+                tftpListener.SendTo(Buffer, 0, Buffer.Length, SocketFlags.None, ReceivePoint1)
             Else
 
 
@@ -582,7 +582,7 @@ end_recovery:
                 Dim oldBlockAck As Long = 1
 
                 'CRC
-                CRC32 = GetCRC32_bootarg(sendBuff2)
+                CRC32 = GetCRC32_bootarg(FileBytes)
                 Debug.Print("Memory CRC32: " & CRC32)
                 For Block = 1 To Startblock
                     percent5 = (Block / Startblock) * 100
@@ -592,12 +592,12 @@ end_recovery:
                         ' The last block carries only the bytes that remain, plus the 4-byte
                         ' header. For example, 1100 bytes at 512 leaves 76 bytes in block 3, in an
                         ' 80-byte packet.
-                        ReDim sendBuff(((sendBuff2.Length - ((Block - 1) * BlockSize)) + 3))
-                        System.Buffer.BlockCopy(sendBuff2, (Block - 1) * BlockSize, sendBuff, 4, (sendBuff2.Length - ((Block - 1) * BlockSize)))
-                        Debug.Print("Lastbytes: " & Str((sendBuff2.Length - ((Block - 1) * BlockSize))))
+                        ReDim sendBuff(((FileBytes.Length - ((Block - 1) * BlockSize)) + 3))
+                        System.Buffer.BlockCopy(FileBytes, (Block - 1) * BlockSize, sendBuff, 4, (FileBytes.Length - ((Block - 1) * BlockSize)))
+                        Debug.Print("Lastbytes: " & Str((FileBytes.Length - ((Block - 1) * BlockSize))))
 
                     Else
-                        System.Buffer.BlockCopy(sendBuff2, (Block - 1) * BlockSize, sendBuff, 4, BlockSize)
+                        System.Buffer.BlockCopy(FileBytes, (Block - 1) * BlockSize, sendBuff, 4, BlockSize)
 
                     End If
 
@@ -610,9 +610,9 @@ end_recovery:
                     sendBuff(3) = Int("&h" & Mid(tim, 3, 2))
 
 resend_data:
-                    listenerTrace1.SendTo(sendBuff, 0, sendBuff.Length, SocketFlags.None, ReceivePoint1)
+                    tftpListener.SendTo(sendBuff, 0, sendBuff.Length, SocketFlags.None, ReceivePoint1)
 
-                    origD = DateAndTime.Now
+                    dtStart = DateAndTime.Now
                     B_Timeout = False
                     ' Oacknr is written outside this method. The wait ends only when it equals the
                     ' block just sent, on a timeout, or when b_send is False.
@@ -621,7 +621,7 @@ resend_data:
 
                         ' Each block waits about 65 seconds at most. A timeout, or b_send going
                         ' False, skips all remaining blocks and the final packet.
-                        Sendtime = DateAndTime.Now.Subtract(origD).TotalSeconds
+                        Sendtime = DateAndTime.Now.Subtract(dtStart).TotalSeconds
                         If Sendtime.ToString > 65 Then
                             B_Timeout = True
 
@@ -676,7 +676,7 @@ resend_data:
                     SendBuff3(1) = 3
                     SendBuff3(2) = Int("&h" & Mid(tim, 1, 2))
                     SendBuff3(3) = Int("&h" & Mid(tim, 3, 2))
-                    listenerTrace1.SendTo(SendBuff3, 0, SendBuff3.Length, SocketFlags.None, ReceivePoint1)
+                    tftpListener.SendTo(SendBuff3, 0, SendBuff3.Length, SocketFlags.None, ReceivePoint1)
                     Debug.Print("Send ACK " & Str(Block) & " - " & tim)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else

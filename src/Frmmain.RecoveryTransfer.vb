@@ -6,7 +6,7 @@ Imports System.Threading
 Partial Public Class Frmmain
     Inherits System.Windows.Forms.Form
 
-    Dim listenerTrace1 As Socket
+    Dim tftpListener As Socket
 
     Dim filesize As Long
     Dim file As String
@@ -79,7 +79,7 @@ Partial Public Class Frmmain
                     ElseIf Len(longBlksizestr) = 3 Then
                         longblksizereqBytes = {0, &H6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, 0, Asc(Mid(longBlksizestr, 1, 1)), Asc(Mid(longBlksizestr, 2, 1)), Asc(Mid(longBlksizestr, 3, 1)), 0}
                     End If
-                    listenerTrace1.SendTo(longblksizereqBytes, 0, longblksizereqBytes.Length, SocketFlags.None, recvendpoint)
+                    tftpListener.SendTo(longblksizereqBytes, 0, longblksizereqBytes.Length, SocketFlags.None, recvendpoint)
                 End If
             Else
                 Defblksize = &H200
@@ -105,7 +105,7 @@ Partial Public Class Frmmain
                 For i As Integer = 0 To inbuf.Length - 1
                     Blkrecv(i + 4) = inbuf(i)
                 Next i
-                listenerTrace1.SendTo(Blkrecv, 0, Blkrecv.Length, SocketFlags.None, recvendpoint)
+                tftpListener.SendTo(Blkrecv, 0, Blkrecv.Length, SocketFlags.None, recvendpoint)
             Else
                 ' Assigning the quotient to a Long rounds it, and the next check adds one when it
                 ' rounded down, which gives the ceiling. Example: 1200 / 512 = 2.34 rounds to 2
@@ -164,7 +164,7 @@ Partial Public Class Frmmain
                     inbuf(1) = 3
                     inbuf(2) = Int("&h" & Mid(blknrstr, 1, 2))
                     inbuf(3) = Int("&h" & Mid(blknrstr, 3, 2))
-send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.None, recvendpoint)
+send_ack:           tftpListener.SendTo(inbuf, 0, inbuf.Length, SocketFlags.None, recvendpoint)
                     Dim starttimer As Date = Now
                     'Block send check
                     B_Timeout = False
@@ -176,8 +176,8 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                         Application.DoEvents()
                         Dim nowtime As Date = Now
                         Dim timeout As TimeSpan = nowtime.Subtract(starttimer)
-                        Dim strTotalSeconds As Double = timeout.TotalSeconds
-                        If strTotalSeconds.ToString > 10.0 Then
+                        Dim totalSeconds As Double = timeout.TotalSeconds
+                        If totalSeconds.ToString > 10.0 Then
                             B_Timeout = True
                         End If
                         If b_send = False Or B_Timeout Then GoTo send_end
@@ -222,7 +222,7 @@ send_ack:           listenerTrace1.SendTo(inbuf, 0, inbuf.Length, SocketFlags.No
                     outrecv(1) = 3
                     outrecv(2) = Int("&h" & Mid(blknrstr, 1, 2))
                     outrecv(3) = Int("&h" & Mid(blknrstr, 3, 2))
-                    listenerTrace1.SendTo(outrecv, 0, outrecv.Length, SocketFlags.None, recvendpoint)
+                    tftpListener.SendTo(outrecv, 0, outrecv.Length, SocketFlags.None, recvendpoint)
                     Debug.Print("Send ACK " & Str(block_nr) & " - " & blknrstr)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
@@ -297,7 +297,7 @@ send_end:
                     ElseIf Len(longBlksizestrAT7000) = 3 Then
                         longblksizereqBytesAT7000 = {0, &H6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, 0, Asc(Mid(longBlksizestrAT7000, 1, 1)), Asc(Mid(longBlksizestrAT7000, 2, 1)), Asc(Mid(longBlksizestrAT7000, 3, 1)), 0}
                     End If
-                    listenerTrace1.SendTo(longblksizereqBytesAT7000, 0, longblksizereqBytesAT7000.Length, SocketFlags.None, recvendpointAT7000)
+                    tftpListener.SendTo(longblksizereqBytesAT7000, 0, longblksizereqBytesAT7000.Length, SocketFlags.None, recvendpointAT7000)
                 End If
             Else
                 DefblksizeAT7000 = &H200
@@ -321,7 +321,7 @@ send_end:
                 For i As Integer = 0 To inbufAT7000.Length - 1
                     blkrecvAT7000(i + 4) = inbufAT7000(i)
                 Next i
-                listenerTrace1.SendTo(blkrecvAT7000, 0, blkrecvAT7000.Length, SocketFlags.None, recvendpointAT7000)
+                tftpListener.SendTo(blkrecvAT7000, 0, blkrecvAT7000.Length, SocketFlags.None, recvendpointAT7000)
             Else
                 len_AT7000 = filesize / DefblksizeAT7000
                 If len_AT7000 < filesize / DefblksizeAT7000 Then
@@ -350,7 +350,7 @@ send_end:
                     inbufAT7000(2) = Int("&h" & Mid(blknrstrAT7000, 1, 2))
                     inbufAT7000(3) = Int("&h" & Mid(blknrstrAT7000, 3, 2))
 send_ackAT7000:
-                    listenerTrace1.SendTo(inbufAT7000, 0, inbufAT7000.Length, SocketFlags.None, recvendpointAT7000)
+                    tftpListener.SendTo(inbufAT7000, 0, inbufAT7000.Length, SocketFlags.None, recvendpointAT7000)
                     Dim starttimerAT7000 As Date = Now
                     'Block send check
                     B_Timeout = False
@@ -359,10 +359,10 @@ send_ackAT7000:
                         Application.DoEvents()
                         Dim nowtimeAT7000 As Date = Now
                         Dim timeoutAT7000 As TimeSpan = nowtimeAT7000.Subtract(starttimerAT7000)
-                        Dim strTotalSecondsAT7000 As Double = timeoutAT7000.TotalSeconds
+                        Dim totalSecondsAT7000 As Double = timeoutAT7000.TotalSeconds
                         ' The recovery upload waits up to 65 seconds per block before giving up,
                         ' against 10 seconds in the main upload.
-                        If strTotalSecondsAT7000.ToString > 65.0 Then
+                        If totalSecondsAT7000.ToString > 65.0 Then
                             B_Timeout = True
                         End If
                         If b_send = False Or B_Timeout Then GoTo send_endAT7000
@@ -399,7 +399,7 @@ send_ackAT7000:
                     L_blksizeB(1) = 3
                     L_blksizeB(2) = Int("&h" & Mid(blknrstrAT7000, 1, 2))
                     L_blksizeB(3) = Int("&h" & Mid(blknrstrAT7000, 3, 2))
-                    listenerTrace1.SendTo(L_blksizeB, 0, L_blksizeB.Length, SocketFlags.None, recvendpointAT7000)
+                    tftpListener.SendTo(L_blksizeB, 0, L_blksizeB.Length, SocketFlags.None, recvendpointAT7000)
                     Debug.Print("Send ACK " & Str(block_nr_AT7000) & " - " & blknrstrAT7000)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else

@@ -16,10 +16,10 @@ Partial Public Class Frmmain
     ''' first, and shows progress in Label15.
     ''' </summary>
     Private Sub Bevestig_mini()
-        ' Off the UI thread this only marshals percent1 to BevestigTrace2. The transfer itself
+        ' Off the UI thread this only marshals percent1 to Trace_mini. The transfer itself
         ' runs only on the UI thread, whose messages DoEvents pumps while waiting.
         If Me.Label15.InvokeRequired Then
-            Dim MyDelegate1 As New DelegateTrace2(AddressOf BevestigTrace2)
+            Dim MyDelegate1 As New DelegateTrace2(AddressOf Trace_mini)
             Label15.Invoke(MyDelegate1, New Object() {percent1})
         Else
             Dim ACKup(3) As Byte
@@ -82,7 +82,7 @@ Partial Public Class Frmmain
                     ElseIf (Len(L_blksize_string) = 3) Then
                         Bytes_blksize = New Byte(13) {0, 6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, 0, Asc(Mid(L_blksize_string, 1, 1)), Asc(Mid(L_blksize_string, 2, 1)), Asc(Mid(L_blksize_string, 3, 1)), 0}
                     End If
-                    listenerTrace1.SendTo(Bytes_blksize, 0, Bytes_blksize.Length, SocketFlags.None, ipep1)
+                    tftpListener.SendTo(Bytes_blksize, 0, Bytes_blksize.Length, SocketFlags.None, ipep1)
                 End If
             Else
                 L_max_blksize = 512
@@ -119,7 +119,7 @@ Partial Public Class Frmmain
                 For i As Integer = 0 To Dataout.Length - 1
                     miniframe(i + 4) = Dataout(i)
                 Next
-                listenerTrace1.SendTo(miniframe, 0, miniframe.Length, SocketFlags.None, ipep1)
+                tftpListener.SendTo(miniframe, 0, miniframe.Length, SocketFlags.None, ipep1)
             Else
                 ' Assigning the Double quotient to a Long rounds to nearest, and the check below
                 ' bumps it when it rounded down, giving the ceiling: 1100/512 = 2.15 becomes 2
@@ -169,7 +169,7 @@ Partial Public Class Frmmain
 
                     'Loop Send Block
                     Do
-                        listenerTrace1.SendTo(Dataout, 0, Dataout.Length, SocketFlags.None, ipep1)
+                        tftpListener.SendTo(Dataout, 0, Dataout.Length, SocketFlags.None, ipep1)
 
                         'Does this take too long ?
                         Dim dtStart As System.DateTime = Now
@@ -228,7 +228,7 @@ Partial Public Class Frmmain
                     ACKup(2) = CInt("&h" & Mid(blockstring, 1, 2))
                     ACKup(3) = CInt("&h" & Mid(blockstring, 3, 2))
                     'Send Last Ack
-                    listenerTrace1.SendTo(ACKup, 0, ACKup.Length, SocketFlags.None, ipep1)
+                    tftpListener.SendTo(ACKup, 0, ACKup.Length, SocketFlags.None, ipep1)
                     Debug.Print("Send ACK " & Str(TotalBlks) & " - " & blockstring)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
@@ -258,7 +258,7 @@ SendEnd:
     ''' </summary>
     Private Sub Bevestig_maxi()
         If Me.Label17.InvokeRequired Then
-            Dim MyDelegate1 As New DelegateTrace3(AddressOf BevestigTrace3)
+            Dim MyDelegate1 As New DelegateTrace3(AddressOf Trace_maxi)
             Label17.Invoke(MyDelegate1, New Object() {percent2})
         Else
             Dim ACKup(3) As Byte
@@ -309,7 +309,7 @@ SendEnd:
                     ElseIf (Len(L_blksize_string) = 3) Then
                         Bytes_blksize = New Byte(13) {0, 6, &H62, &H6C, &H6B, &H73, &H69, &H7A, &H65, 0, Asc(Mid(L_blksize_string, 1, 1)), Asc(Mid(L_blksize_string, 2, 1)), Asc(Mid(L_blksize_string, 3, 1)), 0}
                     End If
-                    listenerTrace1.SendTo(Bytes_blksize, 0, Bytes_blksize.Length, SocketFlags.None, ipep1)
+                    tftpListener.SendTo(Bytes_blksize, 0, Bytes_blksize.Length, SocketFlags.None, ipep1)
                 End If
             Else
                 L_max_blksize = 512
@@ -341,7 +341,7 @@ SendEnd:
                 For i As Integer = 0 To Dataout.Length - 1
                     miniframe(i + 4) = Dataout(i)
                 Next
-                listenerTrace1.SendTo(miniframe, 0, miniframe.Length, SocketFlags.None, ipep1)
+                tftpListener.SendTo(miniframe, 0, miniframe.Length, SocketFlags.None, ipep1)
             Else
                 ' Ceiling block count, as in Bevestig_mini: 1100/512 gives 3.
                 L_tftpblks = filesize / L_max_blksize
@@ -377,7 +377,7 @@ SendEnd:
 
                     'Loop Send Block
                     Do
-                        listenerTrace1.SendTo(Dataout, 0, Dataout.Length, SocketFlags.None, ipep1)
+                        tftpListener.SendTo(Dataout, 0, Dataout.Length, SocketFlags.None, ipep1)
 
                         'Does this take too long ?
                         Dim dtStart As System.DateTime = Now
@@ -429,7 +429,7 @@ SendEnd:
                     ACKup(2) = CInt("&h" & Mid(blockstring, 1, 2))
                     ACKup(3) = CInt("&h" & Mid(blockstring, 3, 2))
                     'Send Last Ack
-                    listenerTrace1.SendTo(ACKup, 0, ACKup.Length, SocketFlags.None, ipep1)
+                    tftpListener.SendTo(ACKup, 0, ACKup.Length, SocketFlags.None, ipep1)
                     Debug.Print("Send ACK " & Str(TotalBlks) & " - " & blockstring)
                     Debug_log("Send ACK " & Str(TotalBlks) & " - " & blockstring)
                     Debug.Print("Using Port: " & Str(SrcP))

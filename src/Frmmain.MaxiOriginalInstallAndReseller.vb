@@ -175,7 +175,7 @@ fourthWhile:
                 Dim t As TimeSpan = t2.Subtract(t1)
                 Dim s As Double = t.TotalSeconds
                 ' Counted from t1, when the load command was sent.
-                If s.ToString > 60 Then
+                If s > 60 Then
                     TxtStatus3.AppendText(vbTab + vbTab + "Uploading image failed" + vbCrLf)
                     MsgBox("Uploading Maxi U-boot failed !!!" + vbCrLf + TxtSerial.Text, MsgBoxStyle.Exclamation, Me.Text)
                     TxtStatus3.AppendText(vbCrLf & "End Uploading Maxi U-boot" & vbCrLf)
@@ -289,7 +289,7 @@ fourthWhile:
                 Dim t As TimeSpan = t2.Subtract(t1)
                 Dim s As Double = t.TotalSeconds
                 ' bootm has 15 seconds from being sent.
-                If s.ToString > 15 Then
+                If s > 15 Then
                     TxtStatus3.AppendText(vbTab + vbTab + "Installing U-boot failed" + vbCrLf)
                     MsgBox("Maxi U-boot installed failed !!!" + vbCrLf + TxtSerial.Text, MsgBoxStyle.Exclamation, Me.Text)
                     TxtStatus3.AppendText(vbCrLf & "End installing Maxi U-boot" & vbCrLf)
@@ -514,7 +514,7 @@ fourthWhile:
             crc = ""
             ' 90000 is hex: 0x90000 = 589824 bytes, matching the "589824 bytes read" size checked
             ' after the USB load. The address must stay equal to destination.
-            Serial_Write("crc a4000000" + " 90000" + vbLf)
+            Serial_Write("crc " + destination + " 90000" + vbLf)
             While Not Prompt()
                 Application.DoEvents()
             End While
@@ -523,7 +523,7 @@ fourthWhile:
         End If
 
         'Stap2-> end
-        If Stap(3) = True And TxtSerial.Text.Contains("CRC32 for a4000000 ...") And b_Connected Then
+        If Stap(3) = True And TxtSerial.Text.Contains("CRC32 for " + destination + " ...") And b_Connected Then
             ' Same extraction as the Maxi install: 8 characters 4 past "==>", uppercased.
             crc = Mid(TxtSerial.Text, InStr(TxtSerial.Text, "==>") + 4, 8).ToUpper
             Debug.Print("CRC: " + crc)
@@ -560,7 +560,7 @@ fourthWhile:
                 Dim t2 As DateTime = DateAndTime.Now
                 Dim t As TimeSpan = t2.Subtract(t1)
                 Dim s As Double = t.TotalSeconds
-                If s.ToString > 15 Then
+                If s > 15 Then
                     TxtStatus4.AppendText(vbTab + vbTab + "Installing U-boot failed" + vbCrLf)
                     MsgBox("Original U-boot installed failed !!!" + vbCrLf + TxtSerial.Text, MsgBoxStyle.Exclamation, Me.Text)
                     TxtStatus4.AppendText(vbCrLf & "End installing Original U-boot" & vbCrLf)

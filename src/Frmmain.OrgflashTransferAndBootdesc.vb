@@ -183,7 +183,7 @@ Partial Public Class Frmmain
                     ' The block number goes big-endian into bytes 2 and 3 from a four-digit hex
                     ' string; for example, 300 gives "012C", so 0x01 and 0x2C. Numbers must stay
                     ' at or below 65535 to fit in four digits.
-                    HexS = Hex(z).ToString.PadLeft(4, "0")
+                    HexS = Hex(z).PadLeft(4, "0")
                     buffer(0) = &H0
                     buffer(1) = &H3
                     buffer(2) = Int("&h" & Mid(HexS, 1, 2))
@@ -208,7 +208,7 @@ allebytessendagain:
                         Seconds = Difference.TotalSeconds
                         ' The box has 65 seconds to acknowledge the current block, counted from
                         ' its last send.
-                        If CDbl(Seconds.ToString) > 65 Then B_Timeout = True
+                        If Seconds > 65 Then B_Timeout = True
 
                         ' Clearing b_send elsewhere aborts the transfer at the next pass.
                         If b_send = False Or B_Timeout = True Then GoTo klaar
@@ -263,7 +263,7 @@ allebytessendagain:
                 ' packet with that number follows, so the box still sees a short final packet. A
                 ' short last block already ends the transfer, so nothing more is sent then.
                 If buffer.Length = blocksize + 4 Then
-                    HexS = Hex(z).ToString.PadLeft(4, "0")
+                    HexS = Hex(z).PadLeft(4, "0")
                     bericht(0) = 0
                     bericht(1) = 3
                     bericht(2) = Int("&h" & Mid(HexS, 1, 2))
@@ -272,7 +272,7 @@ allebytessendagain:
                     Debug.Print("Send ACK " & Str(z) & " - " & HexS)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
-                    HexS = Hex(z - 1).ToString.PadLeft(4, "0")
+                    HexS = Hex(z - 1).PadLeft(4, "0")
                     Debug.Print("Send ACK " & Str(z - 1) & " - " & HexS)
                     Debug.Print("Using Port: " & Str(SrcP))
                 End If

@@ -148,7 +148,7 @@ Partial Public Class Frmmain
                     ' Block numbers go out as two big-endian bytes taken from four hex digits. For
                     ' example, block 300 gives "012C", which becomes bytes 0x01 and 0x2C. Numbers
                     ' therefore fit only up to 65535.
-                    StrBLcknr = Hex(block).ToString.PadLeft(4, CChar("0"))
+                    StrBLcknr = Hex(block).PadLeft(4, "0")
                     Dataout(0) = 0
                     Dataout(1) = 3
                     Dataout(2) = Int("&h" & Mid(StrBLcknr, 1, 2))
@@ -166,7 +166,7 @@ SendAgain:
                         Dim EndTime As System.DateTime = Now
                         Dim Betweentime As System.TimeSpan = EndTime.Subtract(startTime)
                         Dim Betweenseconds As Double = Betweentime.TotalSeconds
-                        If CDbl(Betweenseconds.ToString) > 10 Then B_Timeout = True
+                        If Betweenseconds > 10 Then B_Timeout = True
                         ' b_send going False elsewhere, or the timeout, ends the transfer.
                         If b_send = False Or B_Timeout Then GoTo TransferEnd
                         ' An acknowledgement repeating the previous block number (Oacklast) means
@@ -206,7 +206,7 @@ SendAgain:
                 ' block already ended the transfer and nothing more is sent.
                 If Dataout.Length = (blocklengt + 4) Then
                     ' Done send ACK 
-                    StrBLcknr = Hex(block).ToString.PadLeft(4, CChar("0"))
+                    StrBLcknr = Hex(block).PadLeft(4, "0")
                     ackmsg(0) = 0
                     ackmsg(1) = 3
                     ackmsg(2) = Int("&h" & Mid(StrBLcknr, 1, 2))
@@ -215,7 +215,7 @@ SendAgain:
                     Debug.Print("Send ACK " + Str(block) + " - " + StrBLcknr)
                     Debug.Print("Using Port: " + Str(SrcP))
                 Else
-                    StrBLcknr = Hex(block - 1).ToString.PadLeft(4, CChar("0"))
+                    StrBLcknr = Hex(block - 1).PadLeft(4, "0")
                     Debug.Print("Send ACK " + Str(block - 1) + " - " + StrBLcknr)
                     Debug.Print("Using Port: " + Str(SrcP))
                 End If

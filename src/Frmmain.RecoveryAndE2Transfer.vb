@@ -603,7 +603,7 @@ end_recovery:
 
                     ' The block number goes into bytes 2 and 3, high byte first. For example,
                     ' block 300 is "012C", sent as &H01 and &H2C.
-                    tim = Hex(Block).ToString.PadLeft(4, "0")
+                    tim = Hex(Block).PadLeft(4, "0")
                     sendBuff(0) = 0
                     sendBuff(1) = 3
                     sendBuff(2) = Int("&h" & Mid(tim, 1, 2))
@@ -622,7 +622,7 @@ resend_data:
                         ' Each block waits about 65 seconds at most. A timeout, or b_send going
                         ' False, skips all remaining blocks and the final packet.
                         Sendtime = DateAndTime.Now.Subtract(dtStart).TotalSeconds
-                        If Sendtime.ToString > 65 Then
+                        If Sendtime > 65 Then
                             B_Timeout = True
 
                         End If
@@ -671,7 +671,7 @@ resend_data:
                 ' 1 and 2 full, then an empty block 3.
                 If sendBuff.Length = BlockSize + 4 Then
                     'padding
-                    tim = Hex(Block).ToString.PadLeft(4, "0")
+                    tim = Hex(Block).PadLeft(4, "0")
                     SendBuff3(0) = 0
                     SendBuff3(1) = 3
                     SendBuff3(2) = Int("&h" & Mid(tim, 1, 2))
@@ -680,7 +680,7 @@ resend_data:
                     Debug.Print("Send ACK " & Str(Block) & " - " & tim)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
-                    tim = Hex(Block - 1).ToString.PadLeft(4, "0")
+                    tim = Hex(Block - 1).PadLeft(4, "0")
                     Debug.Print("Send ACK " & Str(Block - 1) & " - " & tim)
                     Debug.Print("Using Port: " & Str(SrcP))
 

@@ -159,7 +159,7 @@ Partial Public Class Frmmain
                     ' Each data packet starts with opcode bytes 0,3 and then the block number as
                     ' two big-endian bytes taken from four hex digits. Block 300 becomes 012C and
                     ' is sent as 01 and 2C. Four digits hold block numbers only up to 65535.
-                    blknrstr = Hex(block_nr).ToString.PadLeft(4, "0")
+                    blknrstr = Hex(block_nr).PadLeft(4, "0")
                     inbuf(0) = 0
                     inbuf(1) = 3
                     inbuf(2) = Int("&h" & Mid(blknrstr, 1, 2))
@@ -177,7 +177,7 @@ send_ack:           tftpListener.SendTo(inbuf, 0, inbuf.Length, SocketFlags.None
                         Dim nowtime As Date = Now
                         Dim timeout As TimeSpan = nowtime.Subtract(starttimer)
                         Dim totalSeconds As Double = timeout.TotalSeconds
-                        If totalSeconds.ToString > 10.0 Then
+                        If totalSeconds > 10.0 Then
                             B_Timeout = True
                         End If
                         If b_send = False Or B_Timeout Then GoTo send_end
@@ -214,7 +214,7 @@ send_ack:           tftpListener.SendTo(inbuf, 0, inbuf.Length, SocketFlags.None
                 'ack last block
                 If inbuf.Length = Defblksize + 4 Then
                     'ack last block
-                    blknrstr = Hex(block_nr).ToString.PadLeft(4, "0")
+                    blknrstr = Hex(block_nr).PadLeft(4, "0")
                     ' After the loop block_nr is len_total + 1. When the last block was full size
                     ' there is no short block to mark the end, so an empty data packet with that
                     ' number follows.
@@ -226,7 +226,7 @@ send_ack:           tftpListener.SendTo(inbuf, 0, inbuf.Length, SocketFlags.None
                     Debug.Print("Send ACK " & Str(block_nr) & " - " & blknrstr)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
-                    blknrstr = Hex(block_nr - 1).ToString.PadLeft(4, "0")
+                    blknrstr = Hex(block_nr - 1).PadLeft(4, "0")
                     outrecv(0) = 0
                     outrecv(1) = 3
                     outrecv(2) = Int("&h" & Mid(blknrstr, 1, 2))
@@ -344,7 +344,7 @@ send_end:
                     Else
                         System.Buffer.BlockCopy(outbufAT7000, (block_nr_AT7000 - 1) * DefblksizeAT7000, inbufAT7000, 4, DefblksizeAT7000)
                     End If
-                    blknrstrAT7000 = Hex(block_nr_AT7000).ToString.PadLeft(4, "0")
+                    blknrstrAT7000 = Hex(block_nr_AT7000).PadLeft(4, "0")
                     inbufAT7000(0) = 0
                     inbufAT7000(1) = 3
                     inbufAT7000(2) = Int("&h" & Mid(blknrstrAT7000, 1, 2))
@@ -362,7 +362,7 @@ send_ackAT7000:
                         Dim totalSecondsAT7000 As Double = timeoutAT7000.TotalSeconds
                         ' The recovery upload waits up to 65 seconds per block before giving up,
                         ' against 10 seconds in the main upload.
-                        If totalSecondsAT7000.ToString > 65.0 Then
+                        If totalSecondsAT7000 > 65.0 Then
                             B_Timeout = True
                         End If
                         If b_send = False Or B_Timeout Then GoTo send_endAT7000
@@ -392,7 +392,7 @@ send_ackAT7000:
                 'AT7000
                 If inbufAT7000.Length = DefblksizeAT7000 + 4 Then
                     'ack last block
-                    blknrstrAT7000 = Hex(block_nr_AT7000).ToString.PadLeft(4, "0")
+                    blknrstrAT7000 = Hex(block_nr_AT7000).PadLeft(4, "0")
                     ' As in the main upload, a full-size last block is followed by an empty packet
                     ' numbered len_AT7000 + 1.
                     L_blksizeB(0) = 0
@@ -403,7 +403,7 @@ send_ackAT7000:
                     Debug.Print("Send ACK " & Str(block_nr_AT7000) & " - " & blknrstrAT7000)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
-                    blknrstrAT7000 = Hex(block_nr_AT7000 - 1).ToString.PadLeft(4, "0")
+                    blknrstrAT7000 = Hex(block_nr_AT7000 - 1).PadLeft(4, "0")
                     Debug.Print("Send ACK " & Str(block_nr_AT7000 - 1) & " - " & blknrstrAT7000)
                     Debug.Print("Using Port: " & Str(SrcP))
                 End If

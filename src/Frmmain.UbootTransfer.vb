@@ -161,7 +161,7 @@ Partial Public Class Frmmain
                     ' Block number as four hex digits, sent high byte first: block 300 is "012C",
                     ' giving bytes 1 and 44. Numbers must stay at or below 65535, because above
                     ' that only the first four digits of the longer hex string are used.
-                    blockstring = Hex(TotalBlks).ToString.PadLeft(4, "0")
+                    blockstring = Hex(TotalBlks).PadLeft(4, "0")
                     Dataout(0) = 0
                     Dataout(1) = 3
                     Dataout(2) = CInt("&h" & Mid(blockstring, 1, 2))
@@ -183,7 +183,7 @@ Partial Public Class Frmmain
                             Dim dtStop As DateTime = Now
                             Dim StopWatch As TimeSpan = dtStop.Subtract(dtStart)
                             Dim totalsecs As Double = StopWatch.TotalSeconds
-                            If totalsecs.ToString > 10 Then B_Timeout = True
+                            If totalsecs > 10 Then B_Timeout = True
                             ' Clearing b_send stops the transfer. Both this and the 10 second
                             ' limit jump to SendEnd, skipping the final frame.
                             If b_send = 0 Or B_Timeout = True Then GoTo SendEnd
@@ -222,7 +222,7 @@ Partial Public Class Frmmain
 
                 'Send Ack if the last block has the full L_max_blksize
                 If Dataout.Length = L_max_blksize + 4 Then
-                    blockstring = Hex(TotalBlks).ToString.PadLeft(4, "0")
+                    blockstring = Hex(TotalBlks).PadLeft(4, "0")
                     ACKup(0) = 0
                     ACKup(1) = 3
                     ACKup(2) = CInt("&h" & Mid(blockstring, 1, 2))
@@ -232,7 +232,7 @@ Partial Public Class Frmmain
                     Debug.Print("Send ACK " & Str(TotalBlks) & " - " & blockstring)
                     Debug.Print("Using Port: " & Str(SrcP))
                 Else
-                    blockstring = Hex(TotalBlks - 1).ToString.PadLeft(4, "0")
+                    blockstring = Hex(TotalBlks - 1).PadLeft(4, "0")
                     Debug.Print("Send ACK " & Str(TotalBlks - 1) & " - " & blockstring)
                     Debug.Print("Using Port: " & Str(SrcP))
 
@@ -369,7 +369,7 @@ SendEnd:
                         Buffer.BlockCopy(FileBytes, (TotalBlks - 1) * L_max_blksize, Dataout, 4, L_max_blksize)
                     End If
 
-                    blockstring = Hex(TotalBlks).ToString.PadLeft(4, "0")
+                    blockstring = Hex(TotalBlks).PadLeft(4, "0")
                     Dataout(0) = 0
                     Dataout(1) = 3
                     Dataout(2) = CInt("&h" & Mid(blockstring, 1, 2))
@@ -388,7 +388,7 @@ SendEnd:
                             Dim dtStop As DateTime = Now
                             Dim StopWatch As TimeSpan = dtStop.Subtract(dtStart)
                             Dim totalsecs As Double = StopWatch.TotalSeconds
-                            If totalsecs.ToString > 10 Then B_Timeout = True
+                            If totalsecs > 10 Then B_Timeout = True
                             If b_send = 0 Or B_Timeout = True Then GoTo SendEnd
                             'Has ACK replied ?
                             If (Oacknr = LastACK) Then
@@ -423,7 +423,7 @@ SendEnd:
 
                 'Send Ack if the last block has the full L_max_blksize
                 If Dataout.Length = L_max_blksize + 4 Then
-                    blockstring = Hex(TotalBlks).ToString.PadLeft(4, "0")
+                    blockstring = Hex(TotalBlks).PadLeft(4, "0")
                     ACKup(0) = 0
                     ACKup(1) = 3
                     ACKup(2) = CInt("&h" & Mid(blockstring, 1, 2))
@@ -435,7 +435,7 @@ SendEnd:
                     Debug.Print("Using Port: " & Str(SrcP))
                     Debug_log("Using Port: " & Str(SrcP))
                 Else
-                    blockstring = Hex(TotalBlks - 1).ToString.PadLeft(4, "0")
+                    blockstring = Hex(TotalBlks - 1).PadLeft(4, "0")
                     Debug.Print("Send ACK " & Str(TotalBlks - 1) & " - " & blockstring)
                     Debug_log("Send ACK " & Str(TotalBlks - 1) & " - " & blockstring)
                     Debug.Print("Using Port: " & Str(SrcP))
